@@ -30,13 +30,13 @@ Partial Public Class VeriVane
                             ' the operator has closed the step choice.
                             Do While ChooseStep.Visible = True
 
-                                StartTimeTimer2 = Timer
+                                StartTimeTimer2 = DateAndTime.Timer
                                 Check500msec = StartTimeTimer2 + 0.5
 
 
                                 Do
                                     Application.DoEvents()
-                                Loop While Check500msec > Timer
+                                Loop While Check500msec > DateAndTime.Timer
 
                             Loop
                             StartContinue()
@@ -443,20 +443,20 @@ Partial Public Class VeriVane
         ' The reply read afterwards holds whatever the module answered to all four.
         SerialPort1.Write("'")
         SerialPort1.Write("'")
-        StartTimeTimer1 = Timer
+        StartTimeTimer1 = DateAndTime.Timer
         Check1sec = StartTimeTimer1 + 1
         Do
             Application.DoEvents()
-        Loop While Check1sec > Timer
+        Loop While Check1sec > DateAndTime.Timer
 
         SerialPort1.Write("'")
         SerialPort1.Write("'")
 
-        StartTimeTimer1 = Timer
+        StartTimeTimer1 = DateAndTime.Timer
         Check1sec = StartTimeTimer1 + 1
         Do
             Application.DoEvents()
-        Loop While Check1sec > Timer
+        Loop While Check1sec > DateAndTime.Timer
 
         strReadFirstBuffer = strReadFirstBuffer & SerialPort1.ReadExisting() 'Dummy read
 

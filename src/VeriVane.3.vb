@@ -342,4 +342,161 @@ Partial Public Class VeriVane
 
 #End Region
 
+#Region "Verification"
+   ''' <summary>
+   ''' Turns the start, stop and step chosen in ChooseStep into motor steps at 400 steps per turn,
+   ''' 0.9 degrees each, as StepAzimuthCalculateSelf does. Verification makes one scan, so the bar
+   ''' holds one scan of the positions.
+   ''' </summary>
+   Private Sub StepAzimuthCalculate()
+       sngAzimuthStartCal = ChoosingStartPoint
+       sngAzimuthStopCal = ChoosingStopPoint
+       sngDegreesAzimuthTotal = Math.Abs(sngAzimuthStopCal - sngAzimuthStartCal)
+       sngStepsAzimuthTotal = 400 * sngDegreesAzimuthTotal / 360
+       sngDegreesAzimuthPerStep = 0.9
+       sngStepDegreesAzimuth = ChoosingStepPoint
+       sngStepsAzimuthPerPosition = sngStepDegreesAzimuth / sngDegreesAzimuthPerStep
+       intStepsAzimuthPerPosition = Int(sngStepsAzimuthPerPosition)
+       sngTotalPositionsAzimuth = sngStepsAzimuthTotal / intStepsAzimuthPerPosition
+       intTotalPositionsAzimuth = Int(sngTotalPositionsAzimuth)
+       intTotalStepsTotalPositions = intStepsAzimuthPerPosition * intTotalPositionsAzimuth
+       intStepLastPosition = sngStepsAzimuthTotal - intTotalStepsTotalPositions
+       ' One extra position for the short last move; position 0 is measured before any step.
+       intTotalPositionsAzimuth = intTotalPositionsAzimuth + 1
+       ProgressBar1.Maximum = intTotalPositionsAzimuth
+   End Sub
+
+   ''' <summary>
+   ''' Measures position 0, then turns intStepsAzimuthPerPosition steps before each further
+   ''' position and intStepLastPosition steps before the last, as StepAzimuthFirstDataSelf does.
+   ''' After each measurement intFlagCallMeasure_DLP_Module is raised, so SetPowerUp powers the
+   ''' motor again before the next step.
+   ''' </summary>
+   Private Sub StepAzimuthFirstData()
+       Do
+           If CounterPositionsAzimuth > 0 Then
+               Do While CounterStepAzimuth < If(CounterPositionsAzimuth < intTotalPositionsAzimuth, intStepsAzimuthPerPosition, intStepLastPosition)
+                   SetPowerUp()
+                   ' One motor step is "1", "W", a 0.4 s wait, "2" and another 0.4 s wait.
+                   SerialPort1.Write("1")
+                   SerialPort1.Write("W")
+                   StartTimeTimer2 = DateAndTime.Timer
+                   Check400msec = StartTimeTimer2 + 0.4
+                   Do
+                       System.Windows.Forms.Application.DoEvents()
+                   Loop Until Check400msec <= DateAndTime.Timer
+                   SerialPort1.Write("2")
+                   StartTimeTimer2 = DateAndTime.Timer
+                   Check400msec = StartTimeTimer2 + 0.4
+                   Do
+                       System.Windows.Forms.Application.DoEvents()
+                   Loop Until Check400msec <= DateAndTime.Timer
+                   ' A stop is honoured only after a step has been sent in full.
+                   If flagStopProgramm = 1 Then Exit Sub
+                   CounterStepAzimuth = CounterStepAzimuth + 1
+                   sngCounterTotalStepsAzimuth = sngCounterTotalStepsAzimuth + 1
+               Loop
+           End If
+           ' The reading is taken at least 1 s after the last motion.
+           StartTimeTimer1 = DateAndTime.Timer
+           Check1sec = StartTimeTimer1 + 1
+           Do
+               System.Windows.Forms.Application.DoEvents()
+           Loop Until Check1sec <= DateAndTime.Timer
+           intCounterTimesRepeat = 0
+           Measure_DLP_Module()
+           If flagError = 1 Then Exit Sub
+           intFlagCallMeasure_DLP_Module = 1
+           CompareValues()
+           CounterStepAzimuth = 0
+           CounterPositionsAzimuth = CounterPositionsAzimuth + 1
+       Loop Until CounterPositionsAzimuth > intTotalPositionsAzimuth
+       intDimensionAzimuth = CounterStorageFirstData
+   End Sub
+
+   ''' <summary>
+   ''' Writes the verification report into oSheet1 and oSheet2. The item passes when the largest
+   ''' deviation outside the dead band is within sngOffset, the MaxDeviation entered.
+   ''' </summary>
+   Sub FillGeneralData()
+       If ErrorOutputFlag = 1 Then Exit Sub
+       FindLimitsDeadBand()
+       FindMaxDeviations()
+       FindMaxDeviationsFrom10To350Degrees()
+       If Math.Abs(sngDeviationMax) <= sngOffset Then
+           Status = "PASS"
+       Else
+           Status = "FAIL"
+       End If
+       oSheet1.Range("A8").Value = "Report Name:"
+       oSheet1.Range("A9").Value = "Report Description:"
+       oSheet1.Range("A10").Value = "Verification Place:"
+       oSheet1.Range("A12").Value = "Verification Date:"
+       oSheet1.Range("A13").Value = "Time Start:"
+       oSheet1.Range("A14").Value = "Time Stop:"
+       oSheet1.Range("A15").Value = "Report Number:"
+       oSheet1.Range("A17").Value = "Manufacturer:"
+       oSheet1.Range("A18").Value = "Type:"
+       oSheet1.Range("A19").Value = "Description:"
+       oSheet1.Range("A21").Value = "Item Serial Number:"
+       oSheet1.Range("A22").Value = "Operator:"
+       oSheet1.Range("A23").Value = "Operation:"
+       oSheet1.Range("A24").Value = "Max Deviation Accepted:"
+       oSheet1.Range("A25").Value = "Dead Band:"
+       oSheet1.Range("A27").Value = "Max Deviation:"
+       oSheet1.Range("A28").Value = "Item Status:"
+       oSheet1.Range("A29").Value = "Max Deviation (10-350 Deg):"
+       oSheet1.Range("A34").Value = "Max Uncertainty (10-350 Deg):"
+       oSheet1.Range("A35").Value = "Next Verification Date:"
+       oSheet1.Range("A37").Value = "VeriVane version:"
+       oSheet1.Range("B8").Value = "CalForm Vane Standar"
+       oSheet1.Range("B9").Value = "Typical Verification Test"
+       oSheet1.Range("B10").Value = VerificationPlace
+       oSheet1.Range("B12").Value = RunDate
+       oSheet1.Range("B13").Value = StartTime
+       oSheet1.Range("B14").Value = StopTime
+       oSheet1.Range("B15").Value = ReportNumber
+       oSheet1.Range("B17").Value = Manufacturer
+       oSheet1.Range("B18").Value = [Type]
+       oSheet1.Range("B19").Value = "Ανεμοδείκτης"
+       oSheet1.Range("B21").Value = SerialNumberVane
+       oSheet1.Range("B22").Value = OperatorName
+       oSheet1.Range("B23").Value = Operation
+       oSheet1.Range("B24").Value = sngOffset
+       If RadioButton1.Checked = True Then
+           oSheet1.Range("B25").Value = strDeadBandDegrees
+       End If
+       If RadioButton2.Checked = True Then
+           oSheet1.Range("B25").Value = "From " & strDeadBandMinus
+           oSheet1.Range("B26").Value = "To " & strDeadBandPlus
+       End If
+       oSheet1.Range("B27").Value = sngDeviationMax
+       oSheet1.Range("B28").Value = Status
+       oSheet1.Range("B28").Font.Bold = True
+       oSheet1.Range("B28").Font.ColorIndex = 3
+       oSheet1.Range("B29").Value = sngDeviationMaxFrom10To350Degrees
+       oSheet1.Range("B34").Value = MaxExpandedUncertainty
+       oSheet1.Range("B35").Value = NextCalDate
+       oSheet1.Range("B37").Value = VeriVaneVersion
+       For n = 8 To 37
+           oSheet1.Range("A" & n).Font.Italic = True
+           oSheet1.Range("A" & n).Font.Size = 10
+       Next
+       ' Headers over the columns CompareValues fills, and the two maxima beside them.
+       oSheet2.Range("A5").Value = "All measurements in Degrees"
+       oSheet2.Range("A8").Value = "Geometrical Value "
+       oSheet2.Range("B8").Value = "VaneValue "
+       oSheet2.Range("C8").Value = "Deviation "
+       oSheet2.Range("D8").Value = "Max Deviation "
+       oSheet2.Range("E8").Value = "Uncertainty "
+       oSheet2.Range("F8").Value = "Max Deviation From10To350 Degrees "
+       oSheet2.Range("D9").Value = sngDeviationMax
+       oSheet2.Range("F9").Value = sngDeviationMaxFrom10To350Degrees
+       For Each collum1 In New String() {"A5", "A8", "B8", "C8", "D8", "E8", "F8"}
+           oSheet2.Range(collum1).Font.Bold = True
+           oSheet2.Range(collum1).Font.Size = 10
+       Next
+   End Sub
+#End Region
+
 End Class

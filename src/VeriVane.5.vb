@@ -1,5 +1,4 @@
 Imports System.IO.Ports
-Imports System.String
 
 Partial Public Class VeriVane
     Inherits System.Windows.Forms.Form

@@ -79,7 +79,62 @@ Partial Public Class VeriVane
     Friend WithEvents ServiceController1 As System.ServiceProcess.ServiceController
 
     '#####################################################################
-    Private Sub VeriVane_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    ''' <summary>
+    ''' Shows the window first, then fills the lists, brings back the entries saved by the last run
+    ''' and probes each serial port for the module. The found port stays open. The check ends with
+    ''' a message; only then do the handlers act on clicks.
+    ''' </summary>
+    Private Sub VeriVane_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Show()
+        oldCI = System.Threading.Thread.CurrentThread.CurrentCulture
+
+        cboChannel.Items.AddRange(New Object() {"3", "4", "5", "6", "7", "8"})
+        cboOperation.Items.AddRange(New Object() {"Continuous", "Non-Continuous"})
+        cboNextVerificationDate.Items.AddRange(New Object() {"6", "12", "24"})
+        ' Dead band widths are whole motor steps of 0.9 degrees.
+        For i = 0 To 10
+            cboDeadBand.Items.Add(CSng(i * 0.9))
+        Next
+        cboSerialPort.Items.AddRange(System.IO.Ports.SerialPort.GetPortNames())
+
+        ' cboVerificationPlace holds no items, so setting its text selects none and shows no box.
+        cboVerificationPlace.Text = GetSetting("VeriVane", "General Data", "VerificationPlace", "")
+        cboOperatorName.Text = GetSetting("VeriVane", "General Data", "Operator", "")
+        cboManufacturer.Text = GetSetting("VeriVane", "General Data", "Manufacturer", "")
+        txtSerialNumber.Text = GetSetting("VeriVane", "General Data", "SerialNumber", "")
+        txtType.Text = GetSetting("VeriVane", "General Data", "Type", "")
+        txtOffset.Text = GetSetting("VeriVane", "General Data", "Offset", "")
+        txtDeadBandPlus.Text = GetSetting("VeriVane", "General Data", "DeadBandPlus", "")
+        txtDeadBandMinus.Text = GetSetting("VeriVane", "General Data", "DeadBandMinus", "")
+
+        ' Set_DLP_Module probes the port named in cboSerialPort and keeps it open if it answers.
+        flagFindPort = 0
+        For k = 0 To cboSerialPort.Items.Count - 1
+            cboSerialPort.Text = cboSerialPort.Items(k)
+            Set_DLP_Module()
+            SerialPortLast = SerialPort
+            If flagFindPort = 1 Then Exit For
+        Next
+
+        If flagFindPort = 1 Then
+            ' The port is open: the handlers must not open it again, and Exit closes it.
+            flagOpenPortCorrectly = 0
+            Msg = "VeriVane found on " & SerialPort & ". OK!"
+            Style = vbOKOnly + vbInformation
+            Title = "OK"
+        Else
+            Msg = "No VeriVane module answered on the serial ports."
+            Style = vbOKOnly + vbCritical
+            Title = "ERROR!"
+        End If
+        Response = MsgBox(Msg, Style, Title)
+        flagCorrectDevice = flagFindPort
+        flagFinishCheckDevice = 1
+
+    End Sub
+
+    '#####################################################################
+    Private Sub VeriVane_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         '  restore the old culture
         System.Threading.Thread.CurrentThread.CurrentCulture = oldCI
