@@ -224,10 +224,11 @@ Partial Public Class VeriVane
                 sngMeasureChannel = (5 * intMeasureChannel) / 1023
                 MeasureChannel = sngMeasureChannel
                 MeasureChannel = MeasureChannel & "V"
-                Pos1 = InStr(MeasureChannel, ChannelSend)
+                Pos1 = InStr(CStr(sngMeasureChannel), ChannelSend)
                 Pos2 = InStr(MeasureChannel, "V")
-                ' When ChannelSend does not occur in the text, Pos1 is 0 and this returns the
-                ' number without the trailing V.
+                ' ChannelSend is looked for in the number alone, so channel 4's "V" never matches
+                ' the unit. When it does not occur, Pos1 is 0 and this returns the number without
+                ' the trailing V.
                 MeasureChannel = Mid(MeasureChannel, Pos1 + 1, Pos2 - Pos1 - 1)
                 dblMeasuredAverage(y) = MeasureChannel
             Next

@@ -99,7 +99,7 @@ Partial Public Class VeriVane
 
                 MeasureChannel = CStr(sngMeasureChannel)
                 MeasureChannel = MeasureChannel & "V"
-                Pos1 = InStr(MeasureChannel, ChannelSend)
+                Pos1 = InStr(CStr(sngMeasureChannel), ChannelSend)
 
                 Pos2 = InStr(MeasureChannel, "V")
                 MeasureChannel = Mid(MeasureChannel, Pos1 + 1, Pos2 - Pos1 - 1)

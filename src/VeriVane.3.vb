@@ -132,10 +132,10 @@ Partial Public Class VeriVane
                sngMeasureChannel = CSng(5 * intMeasureChannel / 1023)
                MeasureChannel = CStr(sngMeasureChannel)
                MeasureChannel = MeasureChannel & "V"
-               Pos1 = InStr(MeasureChannel, ChannelSend)
+               Pos1 = InStr(CStr(sngMeasureChannel), ChannelSend)
                Pos2 = InStr(MeasureChannel, "V")
-               ' If ChannelSend does not occur in the text, Pos1 is 0 and Mid keeps everything
-               ' before the "V".
+               ' ChannelSend is looked for in the number alone, so channel 4's "V" never matches
+               ' the unit. When it does not occur, Pos1 is 0 and Mid keeps everything before the "V".
                MeasureChannel = Mid(MeasureChannel, Pos1 + 1, Pos2 - Pos1 - 1)
                dblMeasuredAverage(y) = CDbl(MeasureChannel)
            Next

@@ -229,9 +229,9 @@ Partial Public Class VeriVane
                 sngMeasureChannel = 5 * intMeasureChannel / 1023
                 MeasureChannel = sngMeasureChannel
                 MeasureChannel = MeasureChannel & "V"
-                ' When ChannelSend does not occur in the text, Pos1 is 0 and Mid keeps everything
-                ' before the "V".
-                Pos1 = InStr(MeasureChannel, ChannelSend)
+                ' ChannelSend is looked for in the number alone, so channel 4's "V" never matches
+                ' the unit. When it does not occur, Pos1 is 0 and Mid keeps everything before the "V".
+                Pos1 = InStr(CStr(sngMeasureChannel), ChannelSend)
                 Pos2 = InStr(MeasureChannel, "V")
                 MeasureChannel = Mid(MeasureChannel, Pos1 + 1, Pos2 - Pos1 - 1)
                 dblMeasuredAverage(y) = MeasureChannel

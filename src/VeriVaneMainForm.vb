@@ -162,6 +162,70 @@ Partial Public Class VeriVane
     End Sub
 
     ''' <summary>
+    ''' Turns the motor one 0.9 degree step forward: "1" sets the direction, then "W" and "2",
+    ''' 0.4 s apart, make the step, as one pass of continuous mode does.
+    ''' </summary>
+    Private Sub GeometricalRightButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles GeometricalRightButton.Click
+        StepGeometricalAngle("1")
+    End Sub
+
+    ''' <summary>
+    ''' Turns the motor one 0.9 degree step back: "Q" sets the reverse direction, as the dead band
+    ''' search does.
+    ''' </summary>
+    Private Sub GeometricalLeftButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles GeometricalLeftButton.Click
+        StepGeometricalAngle("Q")
+    End Sub
+
+    ''' <summary>
+    ''' One motor step in the given direction, behind the same guards and messages as
+    ''' cmdStartContinueMode_Click.
+    ''' </summary>
+    Private Sub StepGeometricalAngle(ByVal direction As String)
+
+        If flagFinishCheckDevice <> 1 Then
+            Msg = "Please wait until an OK message..."
+            Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+            Title = "ERROR!"
+            Response = MsgBox(Msg, CInt(Style), Title)
+        ElseIf flagCorrectDevice <> 1 Then
+            Msg = "The device is not VeriVane!"
+            Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+            Title = "ERROR!"
+            Response = MsgBox(Msg, CInt(Style), Title)
+            End
+        ElseIf FlagStartContinueMode = 1 Or ErrorOutputFlag = 1 Then
+            Return
+        ElseIf flagStartAlready <> 0 Or flagStartSelfVerification <> 0 Or flagStartSearchDeadBand <> 0 Then
+            Msg = "Now processing..."
+            Style = CStr(vbOKOnly + vbOKCancel + vbApplicationModal)
+            Title = "Information"
+            Response = MsgBox(Msg, CInt(Style), Title)
+        Else
+            If flagOpenPortCorrectly = 1 Then
+                SerialPort = cboSerialPort.Text
+                SerialPort1.PortName = SerialPort
+                SerialPort1.Open()
+                flagOpenPortCorrectly = 0
+            End If
+            SerialPort1.Write(direction)
+            SerialPort1.Write("W")
+            StartTimeTimer2 = DateAndTime.Timer
+            Check400msec = StartTimeTimer2 + 0.4
+            Do
+                System.Windows.Forms.Application.DoEvents()
+            Loop Until Check400msec <= DateAndTime.Timer
+            SerialPort1.Write("2")
+            StartTimeTimer2 = DateAndTime.Timer
+            Check400msec = StartTimeTimer2 + 0.4
+            Do
+                System.Windows.Forms.Application.DoEvents()
+            Loop Until Check400msec <= DateAndTime.Timer
+        End If
+
+    End Sub
+
+    ''' <summary>
     ''' Acts on the flagStartProgramm run, not on continuous mode. It clears the start flag so
     ''' repeated clicks have no further effect.
     ''' </summary>

@@ -1,0 +1,48 @@
+Public Class MotorTests
+
+    <Fact>
+    Public Sub ReadPositionShowsTheVanesAngleOnChannelFour()
+        Using New Device("--channel 4 --offset 90")
+            Ui.Run(Sub(ui)
+                       Dim form = ui.Start()
+                       form.cboChannel.Text = "4"
+                       form.cmdRealPosition.PerformClick()
+                       Assert.InRange(Ui.LastMeasuredAngle(form), 89.5, 90.5)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContinuousModeTurnsTheMotorUntilStopped()
+        Using New Device()
+            Ui.Run(Sub(ui)
+                       Dim form = ui.Start()
+                       form.cboChannel.Text = "3"
+                       Dim started = Date.Now
+                       ui.When(Function() Date.Now > started.AddSeconds(2), Sub() form.cmdStopContinueMode.PerformClick())
+                       form.cmdStartContinueMode.PerformClick()
+                       form.cmdRealPosition.PerformClick()
+                       Dim steps = Ui.LastMeasuredAngle(form) / 0.9
+                       Assert.InRange(steps, 1.7, 5.3)
+                       Assert.InRange(steps - Math.Round(steps), -0.3, 0.3)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub JogButtonsTurnOneStepEach()
+        Using New Device()
+            Ui.Run(Sub(ui)
+                       Dim form = ui.Start()
+                       form.cboChannel.Text = "3"
+                       form.GeometricalRightButton.PerformClick()
+                       form.GeometricalRightButton.PerformClick()
+                       form.GeometricalRightButton.PerformClick()
+                       form.GeometricalLeftButton.PerformClick()
+                       form.cmdRealPosition.PerformClick()
+                       Assert.InRange(Ui.LastMeasuredAngle(form), 1.5, 2.1)
+                   End Sub)
+        End Using
+    End Sub
+
+End Class
