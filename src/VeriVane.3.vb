@@ -377,20 +377,7 @@ Partial Public Class VeriVane
            If CounterPositionsAzimuth > 0 Then
                Do While CounterStepAzimuth < If(CounterPositionsAzimuth < intTotalPositionsAzimuth, intStepsAzimuthPerPosition, intStepLastPosition)
                    SetPowerUp()
-                   ' One motor step is "1", "W", a 0.4 s wait, "2" and another 0.4 s wait.
-                   SerialPort1.Write("1")
-                   SerialPort1.Write("W")
-                   StartTimeTimer2 = DateAndTime.Timer
-                   Check400msec = StartTimeTimer2 + 0.4
-                   Do
-                       System.Windows.Forms.Application.DoEvents()
-                   Loop Until Check400msec <= DateAndTime.Timer
-                   SerialPort1.Write("2")
-                   StartTimeTimer2 = DateAndTime.Timer
-                   Check400msec = StartTimeTimer2 + 0.4
-                   Do
-                       System.Windows.Forms.Application.DoEvents()
-                   Loop Until Check400msec <= DateAndTime.Timer
+                   TurnOneStep("1")
                    ' A stop is honoured only after a step has been sent in full.
                    If flagStopProgramm = 1 Then Exit Sub
                    CounterStepAzimuth = CounterStepAzimuth + 1

@@ -208,21 +208,29 @@ Partial Public Class VeriVane
                 SerialPort1.Open()
                 flagOpenPortCorrectly = 0
             End If
-            SerialPort1.Write(direction)
-            SerialPort1.Write("W")
-            StartTimeTimer2 = DateAndTime.Timer
-            Check400msec = StartTimeTimer2 + 0.4
-            Do
-                System.Windows.Forms.Application.DoEvents()
-            Loop Until Check400msec <= DateAndTime.Timer
-            SerialPort1.Write("2")
-            StartTimeTimer2 = DateAndTime.Timer
-            Check400msec = StartTimeTimer2 + 0.4
-            Do
-                System.Windows.Forms.Application.DoEvents()
-            Loop Until Check400msec <= DateAndTime.Timer
+            TurnOneStep(direction)
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' One motor step: the direction ("1" forward, "Q" reverse), then "W" and "2", each followed
+    ''' by a 0.4 s wait during which the form stays responsive.
+    ''' </summary>
+    Private Sub TurnOneStep(ByVal direction As String)
+        SerialPort1.Write(direction)
+        SerialPort1.Write("W")
+        StartTimeTimer2 = DateAndTime.Timer
+        Check400msec = StartTimeTimer2 + 0.4
+        Do
+            System.Windows.Forms.Application.DoEvents()
+        Loop Until Check400msec <= DateAndTime.Timer
+        SerialPort1.Write("2")
+        StartTimeTimer2 = DateAndTime.Timer
+        Check400msec = StartTimeTimer2 + 0.4
+        Do
+            System.Windows.Forms.Application.DoEvents()
+        Loop Until Check400msec <= DateAndTime.Timer
     End Sub
 
     ''' <summary>

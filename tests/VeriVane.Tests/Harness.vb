@@ -84,13 +84,14 @@ Public Class Ui
     End Sub
 
     ''' <summary>Starts the program's main window; its Load runs the device check.</summary>
-    Public Function Start() As Global.VeriVane.VeriVane
+    Public Function Start(Optional ByVal beforeShow As Action(Of Global.VeriVane.VeriVane) = Nothing) As Global.VeriVane.VeriVane
         ' As at the program's start; the globals keep what an earlier test's window left.
         Global.VeriVane.Module1.flagFinishCheckDevice = 0
         Global.VeriVane.Module1.flagCorrectDevice = 0
         Global.VeriVane.Module1.flagOpenPortCorrectly = 1
         Global.VeriVane.Module1.SerialPortLast = ""
         Dim form As New Global.VeriVane.VeriVane()
+        beforeShow?.Invoke(form)
         form.Show()
         Return form
     End Function

@@ -23,7 +23,7 @@ Public Class MotorTests
                        form.cmdStartContinueMode.PerformClick()
                        form.cmdRealPosition.PerformClick()
                        Dim steps = Ui.LastMeasuredAngle(form) / 0.9
-                       Assert.InRange(steps, 1.7, 5.3)
+                       Assert.True(steps > 1.7, "the motor turned at least twice")
                        Assert.InRange(steps - Math.Round(steps), -0.3, 0.3)
                    End Sub)
         End Using

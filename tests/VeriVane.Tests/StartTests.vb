@@ -6,9 +6,15 @@ Public Class StartTests
         SaveSetting("VeriVane", "General Data", "Operator", "Eleni")
         Using New Device()
             Ui.Run(Sub(ui)
-                       ui.When(Function() Application.OpenForms.OfType(Of Global.VeriVane.VeriVane)().Any(Function(f) f.cmdRealPosition.CanSelect),
-                               Sub() Application.OpenForms.OfType(Of Global.VeriVane.VeriVane)().First().cmdRealPosition.PerformClick())
-                       Dim form = ui.Start()
+                       ' A click while Load probes the first port: the window is not yet selectable,
+                       ' so the button's Click is raised as the mouse would raise it.
+                       Dim clicked = False
+                       Dim form = ui.Start(Sub(f) AddHandler f.cboSerialPort.TextChanged,
+                                               Sub()
+                                                   If clicked Then Return
+                                                   clicked = True
+                                                   GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.cmdRealPosition, {EventArgs.Empty})
+                                               End Sub)
                        Assert.Equal({"Please wait until an OK message...", "VeriVane found on /dev/ttyUSB0. OK!"}, ui.Messages)
                        Assert.Equal(1, Global.VeriVane.Module1.flagCorrectDevice)
                        Assert.Equal("SN-41", form.txtSerialNumber.Text)
