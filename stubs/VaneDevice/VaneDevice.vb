@@ -51,8 +51,8 @@ Module VaneDevice
         For Each link In {PortName, deviceEnd}
             If File.Exists(link) OrElse Directory.Exists(link) Then File.Delete(link)
         Next
-        Dim socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & PortName & " pty,raw,echo=0,link=" & deviceEnd) With {.UseShellExecute = False})
-        AddHandler Console.CancelKeyPress, Sub() If Not socat.HasExited Then socat.Kill()
+        ' wait-slave: socat ends, and removes both links, when this stand-in closes its end or ends.
+        Dim socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & PortName & " pty,raw,echo=0,wait-slave,link=" & deviceEnd) With {.UseShellExecute = False})
         Dim waited = 0
         Do Until File.Exists(PortName) AndAlso File.Exists(deviceEnd)
             If socat.HasExited OrElse waited > 100 Then

@@ -24,14 +24,9 @@ Public NotInheritable Class Device
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' The socat that the stand-in started: its parent's id is the fourth field of its stat.
-        Dim socats = Process.GetProcessesByName("socat").Where(Function(p) File.ReadAllText("/proc/" & p.Id & "/stat").Split(" "c)(3) = CStr(StandIn.Id)).ToArray()
+        ' Its socat ends with it, removing the port's link.
         StandIn.Kill()
         StandIn.WaitForExit()
-        For Each socat In socats
-            socat.Kill()
-            socat.WaitForExit()
-        Next
     End Sub
 End Class
 
