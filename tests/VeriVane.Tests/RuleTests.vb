@@ -62,4 +62,38 @@ Public Class RuleTests
                End Sub)
     End Sub
 
+
+    ''' <summary>
+    ''' A dead band search: the forward sweep counts 0 to 360 in 0.9 degree steps, the reverse one
+    ''' 360 down to 0. The vane reads its angle plus its offset, and 0 in its dead band just below
+    ''' 360 degrees.
+    ''' </summary>
+    <Theory>
+    <InlineData(0.0, "+354.6", "+359.1", "PASS")>
+    <InlineData(2.0, "+352.8", "+357.3", "FAIL")>
+    Public Sub DeadBandSearchFindsTheBandAndJudgesTheDeviationsOutsideIt(ByVal offset As Double, ByVal bandFrom As String, ByVal bandTo As String, ByVal expected As String)
+        Ui.Run(Sub(ui)
+                   Dim form = OpenTemplate("CalForm Vane FullVerification.xls")
+                   Dim reads = Function(angle As Single) As Single
+                                   Dim vane = (angle + offset) Mod 360
+                                   Return If(vane >= 355.5, 0, CSng(vane))
+                               End Function
+                   For i = 0 To 401
+                       VeriVaneModule.aGeometricalVaneAngleTestSearchDeadBand(i) = Math.Min(i * 0.9F, 360)
+                       VeriVaneModule.aGeometricalVaneAngleTestSearchDeadBandInverse(i) = Math.Max(360 - i * 0.9F, 0)
+                       VeriVaneModule.aGeometricalStylitisAngleTestSearchDeadBand(i) = reads(VeriVaneModule.aGeometricalVaneAngleTestSearchDeadBand(i))
+                       VeriVaneModule.aGeometricalStylitisAngleTestSearchDeadBandInverse(i) = reads(VeriVaneModule.aGeometricalVaneAngleTestSearchDeadBandInverse(i))
+                       VeriVaneModule.aDeviationRightSearchDeadBand(i) = VeriVaneModule.aGeometricalVaneAngleTestSearchDeadBand(i) - VeriVaneModule.aGeometricalStylitisAngleTestSearchDeadBand(i)
+                       VeriVaneModule.aDeviationInverseSearchDeadBand(i) = VeriVaneModule.aGeometricalVaneAngleTestSearchDeadBandInverse(i) - VeriVaneModule.aGeometricalStylitisAngleTestSearchDeadBandInverse(i)
+                   Next
+                   VeriVaneModule.sngStepDegreesAzimuth = 0.9
+                   VeriVaneModule.CounterStorageFirstData = 402
+                   VeriVaneModule.flagStopProgramm = 0
+                   VeriVaneModule.sngOffset = 1
+                   form.FillGeneralDataSearchDeadBand()
+                   Assert.Equal({bandFrom, bandTo}, {form.txtDeadBandMinus.Text, form.txtDeadBandPlus.Text})
+                   Assert.Equal(expected, VeriVaneModule.Status)
+               End Sub)
+    End Sub
+
 End Class
