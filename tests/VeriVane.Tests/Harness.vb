@@ -18,15 +18,14 @@ Public NotInheritable Class Device
         Assert.Contains("serving", StandIn.StandardOutput.ReadLine())
     End Sub
 
-    ''' <summary>What the operator does when told to invert the vane's supply.</summary>
-    Public Sub SwapPolarity()
-        StandIn.StandardInput.WriteLine()
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' Its socat ends with it, removing the port's link.
+        ' Its socat ends with it, and the port goes with its pseudo-terminal.
         StandIn.Kill()
         StandIn.WaitForExit()
+        For wait = 1 To 250
+            If Not File.Exists("/dev/ttyUSB0") Then Exit For
+            Thread.Sleep(20)
+        Next
     End Sub
 End Class
 
