@@ -479,9 +479,9 @@ Partial Public Class VeriVane
        oSheet2.Range("F8").Value = "Max Deviation From10To350 Degrees "
        oSheet2.Range("D9").Value = sngDeviationMax
        oSheet2.Range("F9").Value = sngDeviationMaxFrom10To350Degrees
-       For Each collum1 In New String() {"A5", "A8", "B8", "C8", "D8", "E8", "F8"}
-           oSheet2.Range(collum1).Font.Bold = True
-           oSheet2.Range(collum1).Font.Size = 10
+       For Each header As String In {"A5", "A8", "B8", "C8", "D8", "E8", "F8"}
+           oSheet2.Range(header).Font.Bold = True
+           oSheet2.Range(header).Font.Size = 10
        Next
    End Sub
 #End Region
