@@ -378,7 +378,7 @@ Partial Public Class VeriVane
                     ' Inverse-direction indices are mirrored as 400 minus the right-direction
                     ' index. This range is the mirror of the minus range used above.
                     sngDeviationMaxInverseSearchDeadBand = aDeviationInverseSearchDeadBand(400 - StopExamineDeadBandMinus + 1)
-                    For i = 400 - StopExamineDeadBandMinus + 1 To StopExamineDeadBandMinus - 1 Step 1
+                    For i = 400 - StopExamineDeadBandMinus + 1 To 400 - StartExamineDeadBandMinus Step 1
                         If Math.Abs(aDeviationInverseSearchDeadBand(i)) >= Math.Abs(sngDeviationMaxInverseSearchDeadBand) Then
                             sngDeviationMaxInverseSearchDeadBand = aDeviationInverseSearchDeadBand(i)
                         Else

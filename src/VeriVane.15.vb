@@ -361,7 +361,7 @@ Partial Public Class VeriVane
             'limits for dead band. It is dead band for the Primary R or V
 
             'check whether the number of degrees not equal to zero
-            If CInt(Math.Abs(DeadBandDegrees)) < sngStepDegreesAzimuth Then
+            If Math.Abs(DeadBandDegrees) < sngStepDegreesAzimuth Then
                 StartExamineDeadBand = 0
                 StopExamineDeadBand = CounterStorageFirstData - 2
             Else

@@ -23,9 +23,10 @@ Partial Public Class VeriVane
         End If
         oSheet1.Range("A29").Value = "Allowed limit (Deg):"
         oSheet1.Range("A30").Value = "Verivane deviation (Deg):"
-        ' Three decimals, with a leading zero forced, so 0.5 is written as 0.500.
+        ' Three decimals, with a leading zero forced, so 0.5 is written as 0.500. The deviation
+        ' shown is the larger in size of the largest positive and the largest negative one.
         oSheet1.Range("B29").Value = FormatNumber(sngAngle3BitAccuracy, 3, TriState.True)
-        oSheet1.Range("B30").Value = FormatNumber(Math.Abs(sngAngleMaxSelfDifSumPositionwithAverage), 3, TriState.True)
+        oSheet1.Range("B30").Value = FormatNumber(Math.Max(Math.Abs(sngAngleMaxSelfDifSumPositionwithAverage), Math.Abs(sngAngleMinSelfDifSumPositionwithAverage)), 3, TriState.True)
         oSheet1.Range("A8").Value = "Report Name:"
         oSheet1.Range("A9").Value = "Report Description:"
         oSheet1.Range("A10").Value = "SelfVerification Place:"

@@ -42,12 +42,14 @@ Public Class RuleTests
 
     ''' <summary>
     ''' Self-verification adds each position's forward and inverted reading; a sound vane gives the
-    ''' same sum everywhere. One sum off by more than 1.0557 degrees is not accepted.
+    ''' same sum everywhere. One sum off by more than 1.0557 degrees is not accepted, and the report
+    ''' shows the largest deviation from the average, above or below it.
     ''' </summary>
     <Theory>
-    <InlineData(0.5, "ACCEPT")>
-    <InlineData(2.5, "NOT ACCEPT")>
-    Public Sub SelfVerificationAcceptsSumsThatStayNearTheirAverage(ByVal error200 As Single, ByVal expected As String)
+    <InlineData(0.5, "ACCEPT", "0.499")>
+    <InlineData(2.5, "NOT ACCEPT", "2.494")>
+    <InlineData(-2.5, "NOT ACCEPT", "2.494")>
+    Public Sub SelfVerificationAcceptsSumsThatStayNearTheirAverage(ByVal error200 As Single, ByVal expected As String, ByVal deviation As String)
         Ui.Run(Sub(ui)
                    Dim form = OpenTemplate("CalForm Vane SelfVerification.xls")
                    form.cboDeadBand.Text = "0"
@@ -59,6 +61,7 @@ Public Class RuleTests
                    VeriVaneModule.aAngleTestSelfSumPosition(200) = 360 + error200
                    form.FillGeneralDataSelf()
                    Assert.Equal(expected, VeriVaneModule.Status)
+                   Assert.Equal(deviation, VeriVaneModule.oSheet1.Range("B30").Value)
                End Sub)
     End Sub
 
@@ -66,12 +69,13 @@ Public Class RuleTests
     ''' <summary>
     ''' A dead band search: the forward sweep counts 0 to 360 in 0.9 degree steps, the reverse one
     ''' 360 down to 0. The vane reads its angle plus its offset, and 0 in its dead band just below
-    ''' 360 degrees.
+    ''' 360 degrees. A deviation of the reverse sweep at 2.7 degrees, between 0 and the band, counts.
     ''' </summary>
     <Theory>
-    <InlineData(0.0, "+354.6", "+359.1", "PASS")>
-    <InlineData(2.0, "+352.8", "+357.3", "FAIL")>
-    Public Sub DeadBandSearchFindsTheBandAndJudgesTheDeviationsOutsideIt(ByVal offset As Double, ByVal bandFrom As String, ByVal bandTo As String, ByVal expected As String)
+    <InlineData(0.0, 0.0, "+354.6", "+359.1", "PASS")>
+    <InlineData(2.0, 0.0, "+352.8", "+357.3", "FAIL")>
+    <InlineData(0.0, 1.5, "+354.6", "+359.1", "FAIL")>
+    Public Sub DeadBandSearchFindsTheBandAndJudgesTheDeviationsOutsideIt(ByVal offset As Double, ByVal reverseAt2point7 As Single, ByVal bandFrom As String, ByVal bandTo As String, ByVal expected As String)
         Ui.Run(Sub(ui)
                    Dim form = OpenTemplate("CalForm Vane FullVerification.xls")
                    Dim reads = Function(angle As Single) As Single
@@ -86,6 +90,7 @@ Public Class RuleTests
                        VeriVaneModule.aDeviationRightSearchDeadBand(i) = VeriVaneModule.aGeometricalVaneAngleTestSearchDeadBand(i) - VeriVaneModule.aGeometricalStylitisAngleTestSearchDeadBand(i)
                        VeriVaneModule.aDeviationInverseSearchDeadBand(i) = VeriVaneModule.aGeometricalVaneAngleTestSearchDeadBandInverse(i) - VeriVaneModule.aGeometricalStylitisAngleTestSearchDeadBandInverse(i)
                    Next
+                   VeriVaneModule.aDeviationInverseSearchDeadBand(397) += reverseAt2point7
                    VeriVaneModule.sngStepDegreesAzimuth = 0.9
                    VeriVaneModule.CounterStorageFirstData = 402
                    VeriVaneModule.flagStopProgramm = 0
