@@ -43,11 +43,12 @@ Public Class ChooseStep
     Private Sub cmdOKConfigure_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOKConfigure.Click
         ChoosingStartPoint = 0
         ChoosingStopPoint = 360
-        ChoosingStepPoint = cboStepDegrees.Text
+        ' Text that is not a number counts as 0, and is refused below with steps under one motor step.
+        ChoosingStepPoint = If(IsNumeric(cboStepDegrees.Text), CSng(cboStepDegrees.Text), 0)
         ChoosingTotalDegrees = ChoosingStopPoint - ChoosingStartPoint
         ' A step equal to 360 passes and gives one step.
-        If ChoosingTotalDegrees < ChoosingStepPoint Then
-            Msg = "Step Degrees must be smaller than total Degrees!"
+        If ChoosingTotalDegrees < ChoosingStepPoint Or ChoosingStepPoint < 0.9F Then
+            Msg = "Step Degrees must be from 0.9 up to total Degrees!"
             Style = vbCritical
             Title = "Error"
             Response = MsgBox(Msg, Style, Title)

@@ -174,7 +174,7 @@ Partial Public Class VeriVane
                                     flagStartSearchDeadBand = 0
                                     Exit Sub
                                 End If
-                                If Offset = "" Then
+                                If Not IsNumeric(Offset) Then
                                     Msg = "You must set MaxDeviation!"
                                     Style = MsgBoxStyle.Critical
                                     Title = "Error"
@@ -185,10 +185,9 @@ Partial Public Class VeriVane
                                     flagStartSearchDeadBand = 0
                                     Exit Sub
                                 End If
-                                ' Only the empty case is checked above. Text that is not a number
-                                ' makes CSng throw instead of showing a message.
+                                ' Empty text and text that is not a number are refused above.
                                 sngOffset = CSng(Offset)
-                                If strNextVerificationDate = "" Then
+                                If Not IsNumeric(strNextVerificationDate) Then
                                     Msg = "You must set NextVerificationDate!"
                                     Style = MsgBoxStyle.Critical
                                     Title = "Error"
@@ -199,8 +198,7 @@ Partial Public Class VeriVane
                                     flagStartSearchDeadBand = 0
                                     Exit Sub
                                 Else
-                                    ' This has the same rule: the entry must be a whole number of
-                                    ' months or CInt throws.
+                                    ' The entry is a number here; CInt rounds it to whole months.
                                     intNextVerificationDate = CInt(strNextVerificationDate)
                                 End If
 

@@ -26,6 +26,8 @@ Partial Public Class VeriVane
             StepAzimuthFirstDataSearchDeadBand()
         End If
 
+        ' After a stop no further step is sent, also by the frames that the recursion returns to.
+        If flagStopProgramm = 1 Then Exit Sub
         If CounterPositionsAzimuth < intTotalPositionsAzimuth Then
             ' If the flag is neither 1 nor 0, no direction byte is sent before W.
             If flagSearchDeadBandRightDirection = 1 Then : SerialPort1.Write("1")
@@ -205,10 +207,20 @@ Partial Public Class VeriVane
 
                 MeasureChannel = ""
 
+                Check1sec = DateAndTime.Timer + 1
                 Do
                     Application.DoEvents()
                     intBytesToRead = SerialPort1.BytesToRead
-                Loop Until intBytesToRead >= 2
+                Loop Until intBytesToRead >= 2 Or DateAndTime.Timer >= Check1sec
+                ' No full reply within a second: the module does not answer.
+                If intBytesToRead < 2 Then
+                    Msg = "The module does not answer!"
+                    Style = vbCritical
+                    Title = "ERROR!"
+                    Response = MsgBox(Msg, Style, Title)
+                    flagStopProgramm = 1 'The run stops as with the Stop button.
+                    Exit Sub
+                End If
 
                 aMeasureChannel(3) = 0
                 aMeasureChannel(2) = 0

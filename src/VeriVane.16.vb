@@ -70,15 +70,25 @@ Partial Public Class VeriVane
 
                 SerialPort1.Write(ChannelSend)
                 MeasureChannel = ""
-                ' Waits for both reply bytes before reading. DoEvents keeps the form responsive
-                ' meanwhile.
+                ' Waits for both reply bytes before reading, for one second at most. DoEvents
+                ' keeps the form responsive meanwhile.
+                Check1sec = DateAndTime.Timer + 1
                 Do
                     System.Windows.Forms.Application.DoEvents()
 
 
                     intBytesToRead = SerialPort1.BytesToRead
 
-                Loop Until intBytesToRead >= 2
+                Loop Until intBytesToRead >= 2 Or Check1sec <= DateAndTime.Timer
+                ' No full reply within a second: the module does not answer.
+                If intBytesToRead < 2 Then
+                    Msg = "The module does not answer!"
+                    Style = vbCritical
+                    Title = "ERROR!"
+                    Response = MsgBox(Msg, Style, Title)
+                    MeasuredValue = "" 'No angle is shown for a read without a reply.
+                    Exit Sub
+                End If
 
                 aMeasureChannel(3) = 0
                 aMeasureChannel(2) = 0

@@ -173,7 +173,7 @@ Partial Public Class VeriVane
                 Response = MsgBox(Msg, Style, Title)
                 flagOKConfigure = 0
                 flagStartAlready = 0
-            ElseIf Offset = "" Then
+            ElseIf Not IsNumeric(Offset) Then
                 Msg = "You must set MaxDeviation!"
                 Style = vbCritical
                 Title = "Error"
@@ -185,7 +185,7 @@ Partial Public Class VeriVane
 
                 sngOffset = Offset
 
-                If strNextVerificationDate = "" Then
+                If Not IsNumeric(strNextVerificationDate) Then
                     Msg = "You must set NextVerificationDate!"
                     Style = vbCritical
                     Title = "Error"

@@ -112,13 +112,23 @@ Partial Public Class VeriVane
                    System.Windows.Forms.Application.DoEvents()
                Loop Until Check100msec <= DateAndTime.Timer
                ' Each request returns two bytes, and the loop below waits until both have
-               ' arrived.
+               ' arrived, for one second at most.
                SerialPort1.Write(ChannelSend)
                MeasureChannel = ""
+               Check1sec = DateAndTime.Timer + 1
                Do
                    System.Windows.Forms.Application.DoEvents()
                    intBytesToRead = SerialPort1.BytesToRead
-               Loop Until intBytesToRead >= 2
+               Loop Until intBytesToRead >= 2 Or Check1sec <= DateAndTime.Timer
+               ' No full reply within a second: the module does not answer.
+               If intBytesToRead < 2 Then
+                   Msg = "The module does not answer!"
+                   Style = vbCritical
+                   Title = "ERROR!"
+                   Response = MsgBox(Msg, Style, Title)
+                   flagStopProgramm = 1 'The run stops as with the Stop button.
+                   Exit Sub
+               End If
                aMeasureChannel(3) = 0
                aMeasureChannel(2) = 0
                ' The first byte is the high byte. BitConverter reads little-endian here, so bytes
@@ -392,7 +402,8 @@ Partial Public Class VeriVane
            Loop Until Check1sec <= DateAndTime.Timer
            intCounterTimesRepeat = 0
            Measure_DLP_Module()
-           If flagError = 1 Then Exit Sub
+           ' After a stop no further step is sent.
+           If flagError = 1 Or flagStopProgramm = 1 Then Exit Sub
            intFlagCallMeasure_DLP_Module = 1
            CompareValues()
            CounterStepAzimuth = 0

@@ -197,7 +197,7 @@ Partial Public Class VeriVane
                                     Exit Sub
                                 End If
 
-                                If strNextVerificationDate = "" Then
+                                If Not IsNumeric(strNextVerificationDate) Then
                                     Msg = "You must set NextVerificationDate!"   ' Define message.
                                     Style = vbOKOnly + vbCritical ' Define buttons.
                                     Title = "Error"    ' Define title.

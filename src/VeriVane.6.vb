@@ -64,6 +64,8 @@ Partial Public Class VeriVane
             CounterPositionsAzimuth = CounterPositionsAzimuth + 1
             StepAzimuthFirstDataSelf()
         End If
+        ' After a stop no further step is sent, also by the frames that the recursion returns to.
+        If flagStopProgramm = 1 Then Exit Sub
         If CounterPositionsAzimuth < intTotalPositionsAzimuth Then  'from 0 to <28
             ' One motor step is "1", "W", a 0.4 s wait, "2" and another 0.4 s wait. Each pass
             ' counts exactly one step.
@@ -207,14 +209,24 @@ Partial Public Class VeriVane
 
                 SerialPort1.Write(ChannelSend)
                 MeasureChannel = ""
+                Check1sec = Microsoft.VisualBasic.DateAndTime.Timer + 1
                 Do
                     'looking to see how many data I have  in the buffer which I want and how this function ReadByte
 
                     System.Windows.Forms.Application.DoEvents()
-                    ' Each request is answered by two bytes, and this loop waits for them with no
-                    ' time limit.
+                    ' Each request is answered by two bytes, and this loop waits for them for one
+                    ' second at most.
                     intBytesToRead = SerialPort1.BytesToRead
-                Loop Until intBytesToRead >= 2
+                Loop Until intBytesToRead >= 2 Or Not Check1sec > Microsoft.VisualBasic.DateAndTime.Timer()
+                ' No full reply within a second: the module does not answer.
+                If intBytesToRead < 2 Then
+                    Msg = "The module does not answer!"
+                    Style = vbCritical
+                    Title = "ERROR!"
+                    Response = MsgBox(Msg, Style, Title)
+                    flagStopProgramm = 1 'The run stops as with the Stop button.
+                    Exit Sub
+                End If
 
                 aMeasureChannel(3) = 0
                 aMeasureChannel(2) = 0

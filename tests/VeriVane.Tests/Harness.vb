@@ -18,6 +18,11 @@ Public NotInheritable Class Device
         Assert.Contains("serving", StandIn.StandardOutput.ReadLine())
     End Sub
 
+    ''' <summary>Sends the stand-in a signal: STOP makes it a module that no longer answers, CONT wakes it.</summary>
+    Public Sub Signal(ByVal name As String)
+        Process.Start(New ProcessStartInfo("kill", "-" & name & " " & StandIn.Id) With {.UseShellExecute = False}).WaitForExit()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         ' Its socat ends with it, and the port goes with its pseudo-terminal.
         StandIn.Kill()
@@ -83,6 +88,9 @@ Public Class Ui
         Global.VeriVane.Module1.flagFinishCheckDevice = 0
         Global.VeriVane.Module1.flagCorrectDevice = 0
         Global.VeriVane.Module1.flagOpenPortCorrectly = 1
+        Global.VeriVane.Module1.flagStartAlready = 0
+        Global.VeriVane.Module1.flagStartSelfVerification = 0
+        Global.VeriVane.Module1.flagStartSearchDeadBand = 0
         Global.VeriVane.Module1.SerialPortLast = ""
         Dim form As New Global.VeriVane.VeriVane()
         beforeShow?.Invoke(form)

@@ -46,6 +46,68 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub VerificationStopsWithAMessageWhenTheModuleDoesNotAnswer()
+        Using device As New Device()
+            Ui.Run(Sub(ui)
+                       Dim form = ui.Start()
+                       FillEntries(form)
+                       ui.When(Function() ChooseStepOnScreen() IsNot Nothing, Sub() ChooseStepOnScreen().cmdOKConfigure.PerformClick())
+                       ' Should the wait never end, the module answers again after a while, and Stop follows.
+                       Dim silent = Date.Now.AddYears(1)
+                       ui.When(Function() form.OutputList.Items.Cast(Of String)().Count(Function(l) l.StartsWith("The geometrical angle")) >= 2,
+                               Sub()
+                                   device.Signal("STOP")
+                                   silent = Date.Now
+                               End Sub)
+                       ui.When(Function() Date.Now > silent.AddSeconds(5), Sub() device.Signal("CONT"))
+                       StopAfter(ui, form, 4)
+                       form.StartButton.PerformClick()
+                       Assert.Equal("The module does not answer!", ui.Messages.Last())
+                       Assert.Equal("", Ui.Cell(Ui.NewestReport("VerificationReports").GetSheetAt(1), "A11"))
+                       Assert.Equal(0, Global.VeriVane.Module1.flagStartAlready)
+                   End Sub)
+        End Using
+    End Sub
+
+    ''' <summary>An entry that is not a number is refused as an empty one, and the run can start again.</summary>
+    <Theory>
+    <InlineData("StartButton", "txtOffset", "You must set MaxDeviation!")>
+    <InlineData("cmdSearchDeadBand", "txtOffset", "You must set MaxDeviation!")>
+    <InlineData("cmdSelfVerification", "cboNextVerificationDate", "You must set NextVerificationDate!")>
+    Public Sub AnEntryThatIsNotANumberIsRefused(ByVal button As String, ByVal entry As String, ByVal message As String)
+        Using New Device()
+            Ui.Run(Sub(ui)
+                       Dim form = ui.Start()
+                       FillEntries(form)
+                       form.Controls.Find(entry, True).Single().Text = "one"
+                       ui.When(Function() ChooseStepOnScreen() IsNot Nothing, Sub() ChooseStepOnScreen().cmdOKConfigure.PerformClick())
+                       CType(form.Controls.Find(button, True).Single(), Button).PerformClick()
+                       Assert.Equal(message, ui.Messages.Last())
+                       Assert.Equal({0, 0, 0}, {Global.VeriVane.Module1.flagStartAlready, Global.VeriVane.Module1.flagStartSelfVerification, Global.VeriVane.Module1.flagStartSearchDeadBand})
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AStepThatIsNotANumberIsRefused()
+        Using New Device()
+            Ui.Run(Sub(ui)
+                       Dim form = ui.Start()
+                       FillEntries(form)
+                       ui.When(Function() ChooseStepOnScreen() IsNot Nothing,
+                               Sub()
+                                   ChooseStepOnScreen().cboStepDegrees.Text = "one"
+                                   ChooseStepOnScreen().cmdOKConfigure.PerformClick()
+                                   ChooseStepOnScreen().Close()
+                               End Sub)
+                       form.StartButton.PerformClick()
+                       Assert.Equal("Step Degrees must be from 0.9 up to total Degrees!", ui.Messages.Last())
+                       Assert.Equal(0, Global.VeriVane.Module1.flagStartAlready)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SelfVerificationSavesTheForwardPassWhenStopped()
         Using New Device()
             Ui.Run(Sub(ui)

@@ -13,6 +13,22 @@ Public Class MotorTests
     End Sub
 
     <Fact>
+    Public Sub ReadPositionEndsWithAMessageWhenTheModuleDoesNotAnswer()
+        Using device As New Device()
+            Ui.Run(Sub(ui)
+                       Dim form = ui.Start()
+                       form.cboChannel.Text = "3"
+                       device.Signal("STOP")
+                       Dim asked = Date.Now
+                       ui.When(Function() Date.Now > asked.AddSeconds(4), Sub() device.Signal("CONT"))
+                       form.cmdRealPosition.PerformClick()
+                       Assert.Equal("The module does not answer!", ui.Messages.Last())
+                       Assert.Contains("The measured angle is  degrees.", form.OutputList.Items.Cast(Of String)())
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ContinuousModeTurnsTheMotorUntilStopped()
         Using New Device()
             Ui.Run(Sub(ui)
