@@ -10,6 +10,9 @@ Public Class RuleTests
         Dim book = CreateObject("Excel.Application").Workbooks.Open("C:\VeriVane_Version_2.0.0\CalDocs\" & file)
         VeriVaneModule.oSheet1 = book.Worksheets(1)
         VeriVaneModule.oSheet2 = book.Worksheets(2)
+        ' As before the start's device check, whatever an earlier test's window left: the settings
+        ' handlers (the dead band buttons that a report selects) then wait instead of ending the program.
+        VeriVaneModule.flagFinishCheckDevice = 0
         Return New Global.VeriVane.VeriVane()
     End Function
 
