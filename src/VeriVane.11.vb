@@ -214,10 +214,7 @@ Partial Public Class VeriVane
                 Loop Until intBytesToRead >= 2 Or DateAndTime.Timer >= Check1sec
                 ' No full reply within a second: the module does not answer.
                 If intBytesToRead < 2 Then
-                    Msg = "The module does not answer!"
-                    Style = vbCritical
-                    Title = "ERROR!"
-                    Response = MsgBox(Msg, Style, Title)
+                    ShowModuleDoesNotAnswer()
                     flagStopProgramm = 1 'The run stops as with the Stop button.
                     Exit Sub
                 End If

@@ -82,10 +82,7 @@ Partial Public Class VeriVane
                 Loop Until intBytesToRead >= 2 Or Check1sec <= DateAndTime.Timer
                 ' No full reply within a second: the module does not answer.
                 If intBytesToRead < 2 Then
-                    Msg = "The module does not answer!"
-                    Style = vbCritical
-                    Title = "ERROR!"
-                    Response = MsgBox(Msg, Style, Title)
+                    ShowModuleDoesNotAnswer()
                     MeasuredValue = "" 'No angle is shown for a read without a reply.
                     Exit Sub
                 End If

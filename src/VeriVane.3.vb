@@ -60,6 +60,17 @@ Partial Public Class VeriVane
 
 #Region "Measure Module DLP"
  ''' <summary>
+ ''' Tells the operator that a reading got no full reply within a second; the four measuring
+ ''' routines then end the reading.
+ ''' </summary>
+ Private Sub ShowModuleDoesNotAnswer()
+       Msg = "The module does not answer!"
+       Style = vbCritical
+       Title = "ERROR!"
+       Response = MsgBox(Msg, Style, Title)
+ End Sub
+
+ ''' <summary>
  ''' Takes 20 readings from the logger and averages them. It then works out the expanded
  ''' uncertainty, in degrees, for the current position.
  ''' </summary>
@@ -122,10 +133,7 @@ Partial Public Class VeriVane
                Loop Until intBytesToRead >= 2 Or Check1sec <= DateAndTime.Timer
                ' No full reply within a second: the module does not answer.
                If intBytesToRead < 2 Then
-                   Msg = "The module does not answer!"
-                   Style = vbCritical
-                   Title = "ERROR!"
-                   Response = MsgBox(Msg, Style, Title)
+                   ShowModuleDoesNotAnswer()
                    flagStopProgramm = 1 'The run stops as with the Stop button.
                    Exit Sub
                End If

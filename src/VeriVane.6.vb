@@ -220,10 +220,7 @@ Partial Public Class VeriVane
                 Loop Until intBytesToRead >= 2 Or Not Check1sec > Microsoft.VisualBasic.DateAndTime.Timer()
                 ' No full reply within a second: the module does not answer.
                 If intBytesToRead < 2 Then
-                    Msg = "The module does not answer!"
-                    Style = vbCritical
-                    Title = "ERROR!"
-                    Response = MsgBox(Msg, Style, Title)
+                    ShowModuleDoesNotAnswer()
                     flagStopProgramm = 1 'The run stops as with the Stop button.
                     Exit Sub
                 End If
