@@ -20,7 +20,7 @@ Partial Public Class VeriVane
         Index350Degrees = 0
 
         If RadioButton1.Checked = True Then
-            For i = CInt(StartExamineDeadBand + 1) To CInt(StopExamineDeadBand - 1)
+            For i = StartExamineDeadBand + 1 To StopExamineDeadBand - 1
                 ' The flag latches on the first sample reaching 10, so later samples cannot move
                 ' Index10Degrees. Until one is found, the index falls back to the first sample in
                 ' range.
@@ -217,10 +217,10 @@ Partial Public Class VeriVane
                     StartExamineDeadBandPlus = 0
                     StopExamineDeadBandPlus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandPlus = CInt(StepsDeadBandPlus)
+                    StartExamineDeadBandPlus = StepsDeadBandPlus
                     ' For example, with CounterStorageFirstData = 722 and 10 steps, the window is
                     ' 10..710.
-                    StopExamineDeadBandPlus = CounterStorageFirstData - CInt(StepsDeadBandPlus) - 2
+                    StopExamineDeadBandPlus = CounterStorageFirstData - StepsDeadBandPlus - 2
                 End If
 
                 DeadBandDegreesMinus = CSng(strDeadBandMinus)
@@ -232,8 +232,8 @@ Partial Public Class VeriVane
                     StartExamineDeadBandMinus = 0
                     StopExamineDeadBandMinus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandMinus = CInt(StepsDeadBandMinus)
-                    StopExamineDeadBandMinus = CounterStorageFirstData - CInt(StepsDeadBandMinus) - 2
+                    StartExamineDeadBandMinus = StepsDeadBandMinus
+                    StopExamineDeadBandMinus = CounterStorageFirstData - StepsDeadBandMinus - 2
                 End If
 
             End If
@@ -271,7 +271,7 @@ Partial Public Class VeriVane
                     StartExamineDeadBandPlus = 0
                     StopExamineDeadBandPlus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandPlus = CInt(StepsDeadBandPlus)
+                    StartExamineDeadBandPlus = StepsDeadBandPlus
 
                     ' With the plus side on zero, only the start is trimmed and the stop stays at
                     ' the end of the store.
@@ -290,7 +290,7 @@ Partial Public Class VeriVane
                     ' Here the minus window runs from the first sample up to its step count
                     ' instead of being trimmed from both ends.
                     StartExamineDeadBandMinus = 0
-                    StopExamineDeadBandMinus = CInt(StepsDeadBandMinus)
+                    StopExamineDeadBandMinus = StepsDeadBandMinus
                 End If
 
             End If
@@ -327,8 +327,8 @@ Partial Public Class VeriVane
                     StartExamineDeadBandPlus = 0
                     StopExamineDeadBandPlus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandPlus = CInt(StepsDeadBandPlus)
-                    StopExamineDeadBandPlus = CInt(CounterStorageFirstData - StepsDeadBandPlus - 2)
+                    StartExamineDeadBandPlus = StepsDeadBandPlus
+                    StopExamineDeadBandPlus = CounterStorageFirstData - StepsDeadBandPlus - 2
                 End If
 
                 DeadBandDegreesMinus = CSng(strDeadBandMinus)
@@ -340,8 +340,8 @@ Partial Public Class VeriVane
                     StartExamineDeadBandMinus = 0
                     StopExamineDeadBandMinus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandMinus = CInt(StepsDeadBandMinus)
-                    StopExamineDeadBandMinus = CInt(CounterStorageFirstData - StepsDeadBandMinus - 2)
+                    StartExamineDeadBandMinus = StepsDeadBandMinus
+                    StopExamineDeadBandMinus = CounterStorageFirstData - StepsDeadBandMinus - 2
                 End If
 
             End If
@@ -365,8 +365,8 @@ Partial Public Class VeriVane
                 StartExamineDeadBand = 0
                 StopExamineDeadBand = CounterStorageFirstData - 2
             Else
-                StartExamineDeadBand = CInt(StepsDeadBand)
-                StopExamineDeadBand = CInt(CounterStorageFirstData - StepsDeadBand - 2)
+                StartExamineDeadBand = StepsDeadBand
+                StopExamineDeadBand = CounterStorageFirstData - StepsDeadBand - 2
             End If
 
         End If

@@ -241,7 +241,7 @@ Partial Public Class VeriVane
                                 Display("Serial Number: " & SerialNumberVane)
                                 Display(" ")
                                 ReportNumber = SerialNumberVane & "\" & RunDate
-                                Today = CDate(Date.Today)
+                                Today = Date.Today
                                 ' The months to add come from the next-verification entry. For
                                 ' example, 12 gives the same day one year later. AddMonths moves a
                                 ' day that does not exist, such as the 31st, to the last day of
@@ -259,7 +259,7 @@ Partial Public Class VeriVane
                                 SaveSetting("VeriVane", "General Data", "Manufacturer", Manufacturer) 'Updates the value for the next run
                                 SaveSetting("VeriVane", "General Data", "SerialNumber", SerialNumberVane) 'Updates the value for the next run
                                 SaveSetting("VeriVane", "General Data", "Type", Type) 'Updates the value for the next run
-                                SaveSetting("VeriVane", "General Data", "Offset", CStr(Offset)) 'Updates the value for the next run
+                                SaveSetting("VeriVane", "General Data", "Offset", Offset) 'Updates the value for the next run
 #End Region
 #Region "Starts Calibration"
                                 flagStartProgramm = 1 'Starts motors

@@ -289,7 +289,7 @@ Partial Public Class VeriVane
                                 ' report number.
                                 RunDate = Replace(Today, "/", "-")
                                 ' The parts are not zero-padded, so 9:05:03 is written as "9:5:3".
-                                StartTime = CStr(Date.Now.Hour()) & ":" & CStr(Date.Now.Minute()) & ":" & CStr(Date.Now.Second())
+                                StartTime = Date.Now.Hour & ":" & Date.Now.Minute & ":" & Date.Now.Second
                                 OutputList.Text = ""
                                 OutputList.Items.Clear()
                                 Display("Starting Self-Verification at: " & StartTime)
@@ -376,7 +376,7 @@ Partial Public Class VeriVane
                                 If flagStopProgramm = 1 Then
                                     flagStopProgramm = 0 'for next stop
 
-                                    StopTime = CStr(Date.Now.Hour()) & ":" & CStr(Date.Now.Minute()) & ":" & CStr(Date.Now.Second())
+                                    StopTime = Date.Now.Hour & ":" & Date.Now.Minute & ":" & Date.Now.Second
                                     Call FillGeneralDataSelf()
 
                                     'SAVE AS
@@ -488,7 +488,7 @@ Partial Public Class VeriVane
                                         flagStopProgramm = 0 'for next stop
                                     End If
 
-                                    StopTime = CStr(Date.Now.Hour()) & ":" & CStr(Date.Now.Minute()) & ":" & CStr(Date.Now.Second())
+                                    StopTime = Date.Now.Hour & ":" & Date.Now.Minute & ":" & Date.Now.Second
                                     Call FillGeneralDataSelf()
 
                                     'SAVE AS

@@ -17,13 +17,12 @@ Partial Public Class VeriVane
         sngAverageSelfSumPositions = 0%
         If Me.RadioButton1.Checked = True Then
             '0 Degrees Deadband
-            For i = CInt(StartExamineDeadBand + 1) To CInt(StopExamineDeadBand - 1)
+            For i = StartExamineDeadBand + 1 To StopExamineDeadBand - 1
                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
             Next
             ' Divides by the number of indices the loop visited: Start = 10 and Stop = 20 give
-            ' indices 11 to 19 and a divisor of 19 - 11 + 1 = 9. The bounds must be whole numbers,
-            ' because the loop rounds them with CInt but the divisor does not. At least one
-            ' reading must lie between them.
+            ' indices 11 to 19 and a divisor of 19 - 11 + 1 = 9. At least one reading must lie
+            ' between them.
             sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((StopExamineDeadBand - 1) - (StartExamineDeadBand + 1) + 1)
         End If
         If Me.RadioButton2.Checked = True Then
@@ -41,7 +40,7 @@ Partial Public Class VeriVane
                         ' as 2 and 3.5 counts as 4. When both widths are under one azimuth step,
                         ' the readings outside the band form one unbroken index range.
                         If Me.RadioButton2.Checked = True Then
-                            For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                            For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
                             sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((StopExamineDeadBandMinus - 1) - (StartExamineDeadBandPlus + 1) + 1)
@@ -54,7 +53,7 @@ Partial Public Class VeriVane
                             ' The first range is indices 1 to StartExamineDeadBandMinus - 1. A
                             ' value of 50 gives 49 readings and a divisor of 49. Index 0 is not
                             ' included.
-                            For i = 1 To CInt(StartExamineDeadBandMinus - 1)
+                            For i = 1 To StartExamineDeadBandMinus - 1
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
                             ' A range whose readings sum to exactly zero is treated like an empty
@@ -72,7 +71,7 @@ Partial Public Class VeriVane
                             ' The second range stops three short of CounterStorageFirstData. With
                             ' 403 and StartExamineDeadBandPlus = 200 it covers indices 201 to 400,
                             ' which is 200 readings and matches the divisor below.
-                            For i = CInt(StartExamineDeadBandPlus + 1) To (CounterStorageFirstData - 1) - 2
+                            For i = StartExamineDeadBandPlus + 1 To (CounterStorageFirstData - 1) - 2
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
                             If sngAverageSelfSumPositions = 0% Then
@@ -93,7 +92,7 @@ Partial Public Class VeriVane
                         End If
                     Else
                         If Me.RadioButton2.Checked = True Then
-                            For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                            For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
                             ' This is the same count as the other single-range branches, written
@@ -109,7 +108,7 @@ Partial Public Class VeriVane
                 If sngDeadBandZeroPlus > 180 And sngDeadBandZeroMinus > 180 Then
                     If CInt(System.Math.Abs(DeadBandDegreesPlus)) < sngStepDegreesAzimuth And CInt(System.Math.Abs(DeadBandDegreesMinus)) < sngStepDegreesAzimuth Then
                         If Me.RadioButton2.Checked = True Then
-                            For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                            For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
                             sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((StopExamineDeadBandMinus - 1) - (StartExamineDeadBandPlus) - 1 + 1)
@@ -118,7 +117,7 @@ Partial Public Class VeriVane
                         ' Uses the same two ranges and the same equal weighting as the two-range
                         ' branch for edges at or below 180.
                         If Me.RadioButton2.Checked = True Then
-                            For i = 1 To CInt(StartExamineDeadBandMinus - 1)
+                            For i = 1 To StartExamineDeadBandMinus - 1
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
                             If sngAverageSelfSumPositions = 0% Then
@@ -130,7 +129,7 @@ Partial Public Class VeriVane
                                 sngAverageSelfSumPositions = 0%
                             End If
 
-                            For i = CInt(StartExamineDeadBandPlus + 1) To (CounterStorageFirstData - 1) - 2
+                            For i = StartExamineDeadBandPlus + 1 To (CounterStorageFirstData - 1) - 2
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
                             If sngAverageSelfSumPositions = 0% Then
@@ -154,7 +153,7 @@ Partial Public Class VeriVane
             ' StopExamineDeadBandPlus; the second range includes its upper bound.
             If sngDeadBandZeroPlus = 0% Then
                 If Me.RadioButton2.Checked = True Then
-                    For i = CInt(StartExamineDeadBandMinus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                    For i = StartExamineDeadBandMinus + 1 To StopExamineDeadBandMinus - 1
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                     Next
                     If sngAverageSelfSumPositions = 0% Then
@@ -166,7 +165,7 @@ Partial Public Class VeriVane
                         sngAverageSelfSumPositions = 0%
                     End If
 
-                    For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandPlus)
+                    For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandPlus
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                     Next
                     If sngAverageSelfSumPositions = 0% Then
@@ -192,7 +191,7 @@ Partial Public Class VeriVane
             ' readings.
             If sngDeadBandZeroMinus = 360 Then
                 If Me.RadioButton2.Checked = True Then
-                    For i = 0 To CInt(StartExamineDeadBandMinus - 1)
+                    For i = 0 To StartExamineDeadBandMinus - 1
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                     Next
                     If sngAverageSelfSumPositions = 0% Then
@@ -204,7 +203,7 @@ Partial Public Class VeriVane
                         sngAverageSelfSumPositions = 0%
                     End If
 
-                    For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                    For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                     Next
                     If sngAverageSelfSumPositions = 0% Then
@@ -244,7 +243,7 @@ Partial Public Class VeriVane
         If Me.RadioButton1.Checked = True Then
             '0 Degrees Deadband
             sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBand + 1))
-            For i = CInt(StartExamineDeadBand + 1) To CInt(StopExamineDeadBand - 1)
+            For i = StartExamineDeadBand + 1 To StopExamineDeadBand - 1
 
                 If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                     sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
@@ -254,7 +253,7 @@ Partial Public Class VeriVane
             Next
 
             sngAngleMinSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBand + 1))
-            For i = CInt(StartExamineDeadBand + 1) To CInt(StopExamineDeadBand - 1)
+            For i = StartExamineDeadBand + 1 To StopExamineDeadBand - 1
 
                 If aAngleTestSelfDifSumPositionwithAverage(i) <= sngAngleMinSelfDifSumPositionwithAverage Then
                     sngAngleMinSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
@@ -274,7 +273,7 @@ Partial Public Class VeriVane
 
                         sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
                         sngAngleMinSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
-                        For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                        For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
 
                             If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
@@ -298,7 +297,7 @@ Partial Public Class VeriVane
 
                         sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
                         sngAngleMinSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
-                        For i = 1 To CInt(StartExamineDeadBandMinus - 1)
+                        For i = 1 To StartExamineDeadBandMinus - 1
 
                             If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
@@ -313,7 +312,7 @@ Partial Public Class VeriVane
                             End If
                         Next
 
-                        For i = CInt(StartExamineDeadBandPlus + 1) To (CounterStorageFirstData - 1) - 2
+                        For i = StartExamineDeadBandPlus + 1 To (CounterStorageFirstData - 1) - 2
                             If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
                             Else
@@ -333,7 +332,7 @@ Partial Public Class VeriVane
 
                         sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
                         sngAngleMinSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
-                        For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                        For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
 
                             If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
@@ -359,7 +358,7 @@ Partial Public Class VeriVane
 
                         sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
                         sngAngleMinSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
-                        For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                        For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
 
                             If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
@@ -382,7 +381,7 @@ Partial Public Class VeriVane
 
                         sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(1)
                         sngAngleMinSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(1)
-                        For i = 1 To CInt(StartExamineDeadBandMinus - 1)
+                        For i = 1 To StartExamineDeadBandMinus - 1
 
                             If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
@@ -397,7 +396,7 @@ Partial Public Class VeriVane
                             End If
                         Next
 
-                        For i = CInt(StartExamineDeadBandPlus + 1) To (CounterStorageFirstData - 1) - 2
+                        For i = StartExamineDeadBandPlus + 1 To (CounterStorageFirstData - 1) - 2
                             If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
                             Else
@@ -422,7 +421,7 @@ Partial Public Class VeriVane
             If Me.RadioButton2.Checked = True Then
                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandMinus + 1))
                 sngAngleMinSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandMinus + 1))
-                For i = CInt(StartExamineDeadBandMinus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                For i = StartExamineDeadBandMinus + 1 To StopExamineDeadBandMinus - 1
                     If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                         sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
                     Else
@@ -435,7 +434,7 @@ Partial Public Class VeriVane
                         sngAngleMinSelfDifSumPositionwithAverage = sngAngleMinSelfDifSumPositionwithAverage
                     End If
                 Next
-                For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandPlus)
+                For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandPlus
                     If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                         sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
                     Else
@@ -457,7 +456,7 @@ Partial Public Class VeriVane
             If Me.RadioButton2.Checked = True Then
                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
                 sngAngleMinSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandPlus + 1))
-                For i = 0 To CInt(StartExamineDeadBandMinus - 1)
+                For i = 0 To StartExamineDeadBandMinus - 1
                     If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                         sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
                     Else
@@ -470,7 +469,7 @@ Partial Public Class VeriVane
                         sngAngleMinSelfDifSumPositionwithAverage = sngAngleMinSelfDifSumPositionwithAverage
                     End If
                 Next
-                For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                     If aAngleTestSelfDifSumPositionwithAverage(i) >= sngAngleMaxSelfDifSumPositionwithAverage Then
                         sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage(i)
                     Else

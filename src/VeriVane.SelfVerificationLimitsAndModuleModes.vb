@@ -57,8 +57,8 @@ Partial Public Class VeriVane
                     StartExamineDeadBandPlus = 0
                     StopExamineDeadBandPlus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandPlus = CInt(StepsDeadBandPlus)
-                    StopExamineDeadBandPlus = CounterStorageFirstData - CInt(StepsDeadBandPlus) - 2
+                    StartExamineDeadBandPlus = StepsDeadBandPlus
+                    StopExamineDeadBandPlus = CounterStorageFirstData - StepsDeadBandPlus - 2
                 End If
                 DeadBandDegreesMinus = strDeadBandMinus
                 StepsDeadBandMinus = CInt(Math.Abs(DeadBandDegreesMinus) / sngStepDegreesAzimuth)
@@ -66,8 +66,8 @@ Partial Public Class VeriVane
                     StartExamineDeadBandMinus = 0
                     StopExamineDeadBandMinus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandMinus = CInt(StepsDeadBandMinus)
-                    StopExamineDeadBandMinus = CounterStorageFirstData - CInt(StepsDeadBandMinus) - 2
+                    StartExamineDeadBandMinus = StepsDeadBandMinus
+                    StopExamineDeadBandMinus = CounterStorageFirstData - StepsDeadBandMinus - 2
                 End If
             End If
         End If
@@ -91,7 +91,7 @@ Partial Public Class VeriVane
                     StartExamineDeadBandPlus = 0
                     StopExamineDeadBandPlus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandPlus = CInt(StepsDeadBandPlus)
+                    StartExamineDeadBandPlus = StepsDeadBandPlus
                     ' Unlike the other branches, this stop value does not subtract the steps.
                     StopExamineDeadBandPlus = CounterStorageFirstData - 2
                 End If
@@ -102,7 +102,7 @@ Partial Public Class VeriVane
                     StopExamineDeadBandMinus = CounterStorageFirstData - 2
                 Else
                     StartExamineDeadBandMinus = 0
-                    StopExamineDeadBandMinus = CInt(StepsDeadBandMinus)
+                    StopExamineDeadBandMinus = StepsDeadBandMinus
                 End If
             End If
         End If
@@ -126,7 +126,7 @@ Partial Public Class VeriVane
                     StartExamineDeadBandPlus = 0
                     StopExamineDeadBandPlus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandPlus = CInt(StepsDeadBandPlus)
+                    StartExamineDeadBandPlus = StepsDeadBandPlus
                     StopExamineDeadBandPlus = CounterStorageFirstData - StepsDeadBandPlus - 2
                 End If
                 DeadBandDegreesMinus = strDeadBandMinus
@@ -135,7 +135,7 @@ Partial Public Class VeriVane
                     StartExamineDeadBandMinus = 0
                     StopExamineDeadBandMinus = CounterStorageFirstData - 2
                 Else
-                    StartExamineDeadBandMinus = CInt(StepsDeadBandMinus)
+                    StartExamineDeadBandMinus = StepsDeadBandMinus
                     StopExamineDeadBandMinus = CounterStorageFirstData - StepsDeadBandMinus - 2
                 End If
             End If
@@ -150,7 +150,7 @@ Partial Public Class VeriVane
                 StartExamineDeadBand = 0
                 StopExamineDeadBand = CounterStorageFirstData - 2
             Else
-                StartExamineDeadBand = CInt(StepsDeadBand)
+                StartExamineDeadBand = StepsDeadBand
                 StopExamineDeadBand = CounterStorageFirstData - StepsDeadBand - 2
             End If
         End If

@@ -97,7 +97,7 @@ Partial Public Class VeriVane
             ' With RadioButton1, only the entries strictly between StartExamineDeadBand and
             ' StopExamineDeadBand are scanned.
             sngDeviationMax = aDeviationTest(StartExamineDeadBand + 1)
-            For i = CInt(StartExamineDeadBand + 1) To CInt(StopExamineDeadBand - 1)
+            For i = StartExamineDeadBand + 1 To StopExamineDeadBand - 1
                 If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
             Next i
         End If
@@ -110,14 +110,14 @@ Partial Public Class VeriVane
                 If CInt(Math.Abs(DeadBandDegreesPlus)) < sngStepDegreesAzimuth And CInt(Math.Abs(DeadBandDegreesMinus)) < sngStepDegreesAzimuth Then
                     If RadioButton2.Checked = True Then
                         sngDeviationMax = aDeviationTest(StartExamineDeadBandPlus + 1)
-                        For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                        For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                             If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                         Next i
                     End If
 
                 ElseIf (sngDeadBandZeroPlus >= 0 And sngDeadBandZeroMinus >= 0) Or (sngDeadBandZeroPlus <= 0 And sngDeadBandZeroMinus <= 0) Then
                     If RadioButton2.Checked = True Then
-                        For i = 1 To CInt(StartExamineDeadBandMinus - 1)
+                        For i = 1 To StartExamineDeadBandMinus - 1
                             ' A deviation of 180 or more in magnitude is wrapped across 0/360 as
                             ' 360 − |d|. For example, 355 becomes 5 and −358 becomes 2. The result
                             ' is never negative, so the sign is lost. The array is changed in
@@ -129,18 +129,18 @@ Partial Public Class VeriVane
                         ' The seed comes from the second range, which is scanned after the first.
                         ' Both ranges compete for the same maximum.
                         sngDeviationMax = aDeviationTest(StartExamineDeadBandPlus + 1)
-                        For i = CInt(1) To CInt(StartExamineDeadBandMinus - 1)
+                        For i = 1 To StartExamineDeadBandMinus - 1
                             If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                         Next i
                         ' The scan stops three entries before CounterStorageFirstData.
-                        For i = CInt(StartExamineDeadBandPlus + 1) To CounterStorageFirstData - 1 - 2
+                        For i = StartExamineDeadBandPlus + 1 To CounterStorageFirstData - 1 - 2
                             If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                         Next i
                     End If
                 Else
                     If RadioButton2.Checked = True Then
                         sngDeviationMax = aDeviationTest(StartExamineDeadBandPlus + 1)
-                        For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                        For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                             If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                         Next i
                     End If
@@ -152,17 +152,17 @@ Partial Public Class VeriVane
                 If CInt(Math.Abs(DeadBandDegreesPlus)) < sngStepDegreesAzimuth And CInt(Math.Abs(DeadBandDegreesMinus)) < sngStepDegreesAzimuth Then
                     If RadioButton2.Checked = True Then
                         sngDeviationMax = aDeviationTest(StartExamineDeadBandPlus + 1)
-                        For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                        For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                             If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                         Next i
                     End If
                 Else
                     If RadioButton2.Checked = True Then
                         sngDeviationMax = aDeviationTest(1)
-                        For i = 1 To CInt(StartExamineDeadBandMinus - 1)
+                        For i = 1 To StartExamineDeadBandMinus - 1
                             If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                         Next i
-                        For i = CInt(StartExamineDeadBandPlus + 1) To CounterStorageFirstData - 1 - 2
+                        For i = StartExamineDeadBandPlus + 1 To CounterStorageFirstData - 1 - 2
                             If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                         Next i
                     End If
@@ -174,16 +174,16 @@ Partial Public Class VeriVane
         If sngDeadBandZeroPlus = 0 Then
             If RadioButton2.Checked = True Then
                 sngDeviationMax = aDeviationTest(StartExamineDeadBandMinus + 1)
-                For i = CInt(StartExamineDeadBandMinus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                For i = StartExamineDeadBandMinus + 1 To StopExamineDeadBandMinus - 1
                     If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                 Next i
                 'Calculate the deviations on the negative side
-                For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandPlus)
+                For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandPlus
                     If Math.Abs(aDeviationTest(i)) >= 180 Then
                         aDeviationTest(i) = 360 - Math.Abs(aDeviationTest(i))
                     End If
                 Next i
-                For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandPlus)
+                For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandPlus
                     If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                 Next i
             End If
@@ -192,16 +192,16 @@ Partial Public Class VeriVane
         If sngDeadBandZeroMinus = 360 Then
             If RadioButton2.Checked = True Then
                 'Calculate the deviations on the negative side
-                For i = CInt(0) To CInt(StartExamineDeadBandMinus - 1)
+                For i = 0 To StartExamineDeadBandMinus - 1
                     If Math.Abs(aDeviationTest(i)) >= 180 Then
                         aDeviationTest(i) = 360 - Math.Abs(aDeviationTest(i))
                     End If
                 Next i
                 sngDeviationMax = aDeviationTest(StartExamineDeadBandPlus + 1)
-                For i = CInt(0) To CInt(StartExamineDeadBandMinus - 1)
+                For i = 0 To StartExamineDeadBandMinus - 1
                     If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                 Next i
-                For i = CInt(StartExamineDeadBandPlus + 1) To CInt(StopExamineDeadBandMinus - 1)
+                For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                     If Math.Abs(aDeviationTest(i)) >= Math.Abs(sngDeviationMax) Then sngDeviationMax = aDeviationTest(i) Else sngDeviationMax = sngDeviationMax
                 Next i
             End If

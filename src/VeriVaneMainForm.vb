@@ -32,7 +32,7 @@ Partial Public Class VeriVane
                                     SerialPort = cboSerialPort.Text
                                     SerialPort1.PortName = SerialPort
                                     SerialPort1.Open()
-                                    flagOpenPortCorrectly = "0"
+                                    flagOpenPortCorrectly = 0
                                 End If
                                 SerialPort1.Write("1")
                                 SerialPort1.Write("W")
@@ -66,41 +66,41 @@ Partial Public Class VeriVane
                             Msg = "Now processing..."
                             ' These constants add up to the OK/Cancel button set. The answer is
                             ' not examined, so either button just returns.
-                            Style = CStr(vbOKOnly + vbOKCancel + vbApplicationModal)
+                            Style = vbOKOnly + vbOKCancel + vbApplicationModal
                             Title = "Information"
-                            Response = MsgBox(Msg, CInt(Style), Title)
+                            Response = MsgBox(Msg, Style, Title)
                             Return
                         End If
                     Else
                         Msg = "Now processing..."
-                        Style = CStr(vbOKOnly + vbOKCancel + vbApplicationModal)
+                        Style = vbOKOnly + vbOKCancel + vbApplicationModal
                         Title = "Information"
-                        Response = MsgBox(Msg, CInt(Style), Title)
+                        Response = MsgBox(Msg, Style, Title)
                         Return
                     End If
                 Else
                     Msg = "Now processing..."
-                    Style = CStr(vbOKOnly + vbOKCancel + vbApplicationModal)
+                    Style = vbOKOnly + vbOKCancel + vbApplicationModal
                     Title = "Information"
-                    Response = MsgBox(Msg, CInt(Style), Title)
+                    Response = MsgBox(Msg, Style, Title)
                     Return
                 End If
             Else
                 ' End terminates the application at once, and no further code in this or any other
                 ' handler runs.
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else
             ' Before the device check finishes, the click only shows this message and changes no
             ' state.
             Msg = "Please wait until an OK message..."
-            Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+            Style = vbOKOnly + vbCritical + vbApplicationModal
             Title = "ERROR!"
-            Response = MsgBox(Msg, CInt(Style), Title)
+            Response = MsgBox(Msg, Style, Title)
         End If
 
     End Sub
@@ -126,37 +126,37 @@ Partial Public Class VeriVane
                             End If
                         Else
                             Msg = "Now processing..."
-                            Style = CStr(vbOKOnly + vbOKCancel + vbApplicationModal)
+                            Style = vbOKOnly + vbOKCancel + vbApplicationModal
                             Title = "Information"
-                            Response = MsgBox(Msg, CInt(Style), Title)
+                            Response = MsgBox(Msg, Style, Title)
                             Return
                         End If
                     Else
                         Msg = "Now processing..."
-                        Style = CStr(vbOKOnly + vbOKCancel + vbApplicationModal)
+                        Style = vbOKOnly + vbOKCancel + vbApplicationModal
                         Title = "Information"
-                        Response = MsgBox(Msg, CInt(Style), Title)
+                        Response = MsgBox(Msg, Style, Title)
                         Return
                     End If
                 Else
                     Msg = "Now processing..."
-                    Style = CStr(vbOKOnly + vbOKCancel + vbApplicationModal)
+                    Style = vbOKOnly + vbOKCancel + vbApplicationModal
                     Title = "Information"
-                    Response = MsgBox(Msg, CInt(Style), Title)
+                    Response = MsgBox(Msg, Style, Title)
                     Return
                 End If
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else
             Msg = "Please wait until an OK message..."
-            Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+            Style = vbOKOnly + vbCritical + vbApplicationModal
             Title = "ERROR!"
-            Response = MsgBox(Msg, CInt(Style), Title)
+            Response = MsgBox(Msg, Style, Title)
         End If
 
     End Sub
@@ -185,22 +185,22 @@ Partial Public Class VeriVane
 
         If flagFinishCheckDevice <> 1 Then
             Msg = "Please wait until an OK message..."
-            Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+            Style = vbOKOnly + vbCritical + vbApplicationModal
             Title = "ERROR!"
-            Response = MsgBox(Msg, CInt(Style), Title)
+            Response = MsgBox(Msg, Style, Title)
         ElseIf flagCorrectDevice <> 1 Then
             Msg = "The device is not VeriVane!"
-            Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+            Style = vbOKOnly + vbCritical + vbApplicationModal
             Title = "ERROR!"
-            Response = MsgBox(Msg, CInt(Style), Title)
+            Response = MsgBox(Msg, Style, Title)
             End
         ElseIf FlagStartContinueMode = 1 Or ErrorOutputFlag = 1 Then
             Return
         ElseIf flagStartAlready <> 0 Or flagStartSelfVerification <> 0 Or flagStartSearchDeadBand <> 0 Then
             Msg = "Now processing..."
-            Style = CStr(vbOKOnly + vbOKCancel + vbApplicationModal)
+            Style = vbOKOnly + vbOKCancel + vbApplicationModal
             Title = "Information"
-            Response = MsgBox(Msg, CInt(Style), Title)
+            Response = MsgBox(Msg, Style, Title)
         Else
             If flagOpenPortCorrectly = 1 Then
                 SerialPort = cboSerialPort.Text
@@ -247,16 +247,16 @@ Partial Public Class VeriVane
                 End If
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else
             Msg = "Please wait until an OK message..."
-            Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+            Style = vbOKOnly + vbCritical + vbApplicationModal
             Title = "ERROR!"
-            Response = MsgBox(Msg, CInt(Style), Title)
+            Response = MsgBox(Msg, Style, Title)
         End If
 
     End Sub
@@ -277,16 +277,16 @@ Partial Public Class VeriVane
                 End
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else
             Msg = "Please wait until an OK message..."
-            Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+            Style = vbOKOnly + vbCritical + vbApplicationModal
             Title = "ERROR!"
-            Response = MsgBox(Msg, CInt(Style), Title)
+            Response = MsgBox(Msg, Style, Title)
         End If
 
     End Sub
@@ -301,9 +301,9 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else : Return
@@ -318,9 +318,9 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else : Return
@@ -335,9 +335,9 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else : Return
@@ -352,15 +352,15 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else
             ' Unlike the other settings handlers, this one shows a box before returning. It uses
             ' whatever Msg, Style and Title were last set by any handler.
-            Response = MsgBox(Msg, CInt(Style), Title)
+            Response = MsgBox(Msg, Style, Title)
             Return
         End If
         If ErrorOutputFlag = 1 Then
@@ -373,9 +373,9 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else : Return
@@ -390,9 +390,9 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else : Return
@@ -407,9 +407,9 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else : Return
@@ -424,9 +424,9 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else : Return
@@ -441,9 +441,9 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else : Return
@@ -458,9 +458,9 @@ Partial Public Class VeriVane
             If flagCorrectDevice = 1 Then
             Else
                 Msg = "The device is not VeriVane!"
-                Style = CStr(vbOKOnly + vbCritical + vbApplicationModal)
+                Style = vbOKOnly + vbCritical + vbApplicationModal
                 Title = "ERROR!"
-                Response = MsgBox(Msg, CInt(Style), Title)
+                Response = MsgBox(Msg, Style, Title)
                 End
             End If
         Else : Return
