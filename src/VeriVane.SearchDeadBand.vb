@@ -31,7 +31,7 @@ Partial Public Class VeriVane
     Private Sub cmdSearchDeadBand_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSearchDeadBand.Click
         ' This is reset at the start of every run so values from an earlier report do not carry
         ' over.
-        MaxExpandedUncertainty = 0I
+        MaxExpandedUncertainty = 0
         If flagFinishCheckDevice = 1 Then
 #Region "Device is correct!Now start Search_Dead_Band"
             If flagCorrectDevice = 1 Then
@@ -52,8 +52,8 @@ Partial Public Class VeriVane
 
                             ' Disabled for the length of the run. Both finishing paths turn them
                             ' back on.
-                            RadioButton1.Enabled = 0
-                            RadioButton2.Enabled = 0
+                            RadioButton1.Enabled = False
+                            RadioButton2.Enabled = False
 
                             'Defines Full Range of Search-Dead-Band Azimuth Top,Bottom,Left To Right
                             ChoosingStartPoint = 0
@@ -208,16 +208,16 @@ Partial Public Class VeriVane
                                 ' Indices 0 to 405 are cleared, so every one of these arrays needs
                                 ' at least 406 elements.
                                 For i = 0 To 405
-                                    aGeometricalStylitisVoltageTestSearchDeadBand(i) = 0I
-                                    aGeometricalStylitisAngleTestSearchDeadBand(i) = 0I
-                                    aGeometricalStylitisVoltageTestSearchDeadBandInverse(i) = 0I
-                                    aGeometricalStylitisAngleTestSearchDeadBandInverse(i) = 0I
-                                    aGeometricalVaneAngleTestSearchDeadBand(i) = 0I
-                                    aGeometricalVaneAngleTestSearchDeadBandInverse(i) = 0I
-                                    aDeviationRightSearchDeadBand(i) = 0I
-                                    aUncertaintyRightSearchDeadBand(i) = 0I
-                                    aDeviationInverseSearchDeadBand(i) = 0I
-                                    aUncertaintyInverseSearchDeadBand(i) = 0I
+                                    aGeometricalStylitisVoltageTestSearchDeadBand(i) = 0
+                                    aGeometricalStylitisAngleTestSearchDeadBand(i) = 0
+                                    aGeometricalStylitisVoltageTestSearchDeadBandInverse(i) = 0
+                                    aGeometricalStylitisAngleTestSearchDeadBandInverse(i) = 0
+                                    aGeometricalVaneAngleTestSearchDeadBand(i) = 0
+                                    aGeometricalVaneAngleTestSearchDeadBandInverse(i) = 0
+                                    aDeviationRightSearchDeadBand(i) = 0
+                                    aUncertaintyRightSearchDeadBand(i) = 0
+                                    aDeviationInverseSearchDeadBand(i) = 0
+                                    aUncertaintyInverseSearchDeadBand(i) = 0
                                 Next
 #End Region
 #Region "Paths"
@@ -385,8 +385,8 @@ Partial Public Class VeriVane
                                 flagStartAlready = 0
                                 flagStartSelfVerification = 0
                                 flagStartSearchDeadBand = 0
-                                RadioButton1.Enabled = 1
-                                RadioButton2.Enabled = 1
+                                RadioButton1.Enabled = True
+                                RadioButton2.Enabled = True
                                 Exit Sub
 ' This is reached only after a stop request. It saves the report like the normal path and clears
 ' the same flags.
@@ -406,8 +406,8 @@ ExitHere:
                                 flagStartAlready = 0
                                 flagStartSelfVerification = 0
                                 flagStartSearchDeadBand = 0
-                                RadioButton1.Enabled = 1
-                                RadioButton2.Enabled = 1
+                                RadioButton1.Enabled = True
+                                RadioButton2.Enabled = True
                                 Exit Sub
 #End Region
                             End If

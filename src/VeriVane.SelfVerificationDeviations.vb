@@ -14,7 +14,7 @@ Partial Public Class VeriVane
     Public Sub FindMaxDeviationsSelf()
         ' If neither radio button is checked, the average stays 0, every deviation is just the
         ' negated reading, and the max and min keep whatever they held before this call.
-        sngAverageSelfSumPositions = 0%
+        sngAverageSelfSumPositions = 0
         If Me.RadioButton1.Checked = True Then
             '0 Degrees Deadband
             For i = StartExamineDeadBand + 1 To StopExamineDeadBand - 1
@@ -26,7 +26,7 @@ Partial Public Class VeriVane
             sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((StopExamineDeadBand - 1) - (StartExamineDeadBand + 1) + 1)
         End If
         If Me.RadioButton2.Checked = True Then
-            sngAverageSelfSumPositions = 0%
+            sngAverageSelfSumPositions = 0
             ' A dead band edge sitting exactly on 0 or 360 is handled by the separate blocks
             ' further down, not here.
             If sngDeadBandZeroPlus <> 0 And sngDeadBandZeroMinus <> 360 Then
@@ -45,7 +45,7 @@ Partial Public Class VeriVane
                             Next
                             sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((StopExamineDeadBandMinus - 1) - (StartExamineDeadBandPlus + 1) + 1)
                         End If
-                    ElseIf sngDeadBandZeroPlus >= 0% And sngDeadBandZeroMinus >= 0% Or sngDeadBandZeroPlus <= 0% And sngDeadBandZeroMinus <= 0% Then
+                    ElseIf sngDeadBandZeroPlus >= 0 And sngDeadBandZeroMinus >= 0 Or sngDeadBandZeroPlus <= 0 And sngDeadBandZeroMinus <= 0 Then
                         ' And binds tighter than Or, so the condition reads (both edges >= 0) Or
                         ' (both edges <= 0). Here the readings outside the band form two ranges,
                         ' one before it and one after it, and each range is averaged on its own.
@@ -59,14 +59,14 @@ Partial Public Class VeriVane
                             ' A range whose readings sum to exactly zero is treated like an empty
                             ' one. Its factor is set to 0 and the other range's average is used
                             ' alone.
-                            If sngAverageSelfSumPositions = 0% Then
-                                sngAverageSelfSumPositionsFactor1 = 0%
-                                sngAverageSelfSumPositions = 0%
+                            If sngAverageSelfSumPositions = 0 Then
+                                sngAverageSelfSumPositionsFactor1 = 0
+                                sngAverageSelfSumPositions = 0
                             Else
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((StartExamineDeadBandMinus - 1) - 1 + 1)
                                 sngAverageSelfSumPositionsFactor1 = sngAverageSelfSumPositions
                                 ' Cleared so the second range starts summing from zero.
-                                sngAverageSelfSumPositions = 0%
+                                sngAverageSelfSumPositions = 0
                             End If
                             ' The second range stops three short of CounterStorageFirstData. With
                             ' 403 and StartExamineDeadBandPlus = 200 it covers indices 201 to 400,
@@ -74,13 +74,13 @@ Partial Public Class VeriVane
                             For i = StartExamineDeadBandPlus + 1 To (CounterStorageFirstData - 1) - 2
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
-                            If sngAverageSelfSumPositions = 0% Then
-                                sngAverageSelfSumPositionsFactor2 = 0%
-                                sngAverageSelfSumPositions = 0%
+                            If sngAverageSelfSumPositions = 0 Then
+                                sngAverageSelfSumPositionsFactor2 = 0
+                                sngAverageSelfSumPositions = 0
                             Else
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((CounterStorageFirstData - 3) - (StartExamineDeadBandPlus + 1) + 1)
                                 sngAverageSelfSumPositionsFactor2 = sngAverageSelfSumPositions
-                                sngAverageSelfSumPositions = 0%
+                                sngAverageSelfSumPositions = 0
                             End If
 
                             ' Each range's average counts equally, however many readings it holds.
@@ -120,25 +120,25 @@ Partial Public Class VeriVane
                             For i = 1 To StartExamineDeadBandMinus - 1
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
-                            If sngAverageSelfSumPositions = 0% Then
-                                sngAverageSelfSumPositionsFactor1 = 0%
-                                sngAverageSelfSumPositions = 0%
+                            If sngAverageSelfSumPositions = 0 Then
+                                sngAverageSelfSumPositionsFactor1 = 0
+                                sngAverageSelfSumPositions = 0
                             Else
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((StartExamineDeadBandMinus - 1) - 1 + 1)
                                 sngAverageSelfSumPositionsFactor1 = sngAverageSelfSumPositions
-                                sngAverageSelfSumPositions = 0%
+                                sngAverageSelfSumPositions = 0
                             End If
 
                             For i = StartExamineDeadBandPlus + 1 To (CounterStorageFirstData - 1) - 2
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                             Next
-                            If sngAverageSelfSumPositions = 0% Then
-                                sngAverageSelfSumPositionsFactor2 = 0%
-                                sngAverageSelfSumPositions = 0%
+                            If sngAverageSelfSumPositions = 0 Then
+                                sngAverageSelfSumPositionsFactor2 = 0
+                                sngAverageSelfSumPositions = 0
                             Else
                                 sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((CounterStorageFirstData - 3) - (StartExamineDeadBandPlus + 1) + 1)
                                 sngAverageSelfSumPositionsFactor2 = sngAverageSelfSumPositions
-                                sngAverageSelfSumPositions = 0%
+                                sngAverageSelfSumPositions = 0
                             End If
 
                             If sngAverageSelfSumPositionsFactor1 = 0 Then sngAverageSelfSumPositions = sngAverageSelfSumPositionsFactor2
@@ -151,33 +151,33 @@ Partial Public Class VeriVane
             ' Dead band edge at 0. The ranges are StartExamineDeadBandMinus + 1 to
             ' StopExamineDeadBandMinus - 1 and StartExamineDeadBandPlus + 1 to
             ' StopExamineDeadBandPlus; the second range includes its upper bound.
-            If sngDeadBandZeroPlus = 0% Then
+            If sngDeadBandZeroPlus = 0 Then
                 If Me.RadioButton2.Checked = True Then
                     For i = StartExamineDeadBandMinus + 1 To StopExamineDeadBandMinus - 1
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                     Next
-                    If sngAverageSelfSumPositions = 0% Then
-                        sngAverageSelfSumPositionsFactor1 = 0%
-                        sngAverageSelfSumPositions = 0%
+                    If sngAverageSelfSumPositions = 0 Then
+                        sngAverageSelfSumPositionsFactor1 = 0
+                        sngAverageSelfSumPositions = 0
                     Else
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((StopExamineDeadBandMinus - 1) - (StartExamineDeadBandMinus) - 1 + 1)
                         sngAverageSelfSumPositionsFactor1 = sngAverageSelfSumPositions
-                        sngAverageSelfSumPositions = 0%
+                        sngAverageSelfSumPositions = 0
                     End If
 
                     For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandPlus
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                     Next
-                    If sngAverageSelfSumPositions = 0% Then
-                        sngAverageSelfSumPositionsFactor2 = 0%
-                        sngAverageSelfSumPositions = 0%
+                    If sngAverageSelfSumPositions = 0 Then
+                        sngAverageSelfSumPositionsFactor2 = 0
+                        sngAverageSelfSumPositions = 0
                     Else
                         ' StopExamineDeadBandPlus - StartExamineDeadBandPlus equals the reading
                         ' count of the second range. Start = 4 and Stop = 9 give indices 5 to 9,
                         ' which is 5 readings.
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions / (StopExamineDeadBandPlus - StartExamineDeadBandPlus)
                         sngAverageSelfSumPositionsFactor2 = sngAverageSelfSumPositions
-                        sngAverageSelfSumPositions = 0%
+                        sngAverageSelfSumPositions = 0
                     End If
 
                     If sngAverageSelfSumPositionsFactor1 = 0 Then sngAverageSelfSumPositions = sngAverageSelfSumPositionsFactor2
@@ -194,25 +194,25 @@ Partial Public Class VeriVane
                     For i = 0 To StartExamineDeadBandMinus - 1
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                     Next
-                    If sngAverageSelfSumPositions = 0% Then
-                        sngAverageSelfSumPositionsFactor1 = 0%
-                        sngAverageSelfSumPositions = 0%
+                    If sngAverageSelfSumPositions = 0 Then
+                        sngAverageSelfSumPositionsFactor1 = 0
+                        sngAverageSelfSumPositions = 0
                     Else
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions / (StartExamineDeadBandMinus)
                         sngAverageSelfSumPositionsFactor1 = sngAverageSelfSumPositions
-                        sngAverageSelfSumPositions = 0%
+                        sngAverageSelfSumPositions = 0
                     End If
 
                     For i = StartExamineDeadBandPlus + 1 To StopExamineDeadBandMinus - 1
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions + aAngleTestSelfSumPosition(i)
                     Next
-                    If sngAverageSelfSumPositions = 0% Then
-                        sngAverageSelfSumPositionsFactor2 = 0%
-                        sngAverageSelfSumPositions = 0%
+                    If sngAverageSelfSumPositions = 0 Then
+                        sngAverageSelfSumPositionsFactor2 = 0
+                        sngAverageSelfSumPositions = 0
                     Else
                         sngAverageSelfSumPositions = sngAverageSelfSumPositions / ((StopExamineDeadBandMinus - 1) - (StartExamineDeadBandPlus)-1 + 1)
                         sngAverageSelfSumPositionsFactor2 = sngAverageSelfSumPositions
-                        sngAverageSelfSumPositions = 0%
+                        sngAverageSelfSumPositions = 0
                     End If
 
                     If sngAverageSelfSumPositionsFactor1 = 0 Then sngAverageSelfSumPositions = sngAverageSelfSumPositionsFactor2
@@ -265,7 +265,7 @@ Partial Public Class VeriVane
 
         ' Uses the same branch tests as the averaging part, so the max and min come from the same
         ' readings the average was taken over.
-        If sngDeadBandZeroPlus <> 0% And sngDeadBandZeroMinus <> 360 Then
+        If sngDeadBandZeroPlus <> 0 And sngDeadBandZeroMinus <> 360 Then
             If sngDeadBandZeroPlus <= 180 And sngDeadBandZeroMinus <= 180 Then
                 'cross zero degrees
                 If CInt(System.Math.Abs(DeadBandDegreesPlus)) < sngStepDegreesAzimuth And CInt(System.Math.Abs(DeadBandDegreesMinus)) < sngStepDegreesAzimuth Then
@@ -289,7 +289,7 @@ Partial Public Class VeriVane
                         Next
 
                     End If
-                ElseIf sngDeadBandZeroPlus >= 0% And sngDeadBandZeroMinus >= 0% Or sngDeadBandZeroPlus <= 0% And sngDeadBandZeroMinus <= 0% Then
+                ElseIf sngDeadBandZeroPlus >= 0 And sngDeadBandZeroMinus >= 0 Or sngDeadBandZeroPlus <= 0 And sngDeadBandZeroMinus <= 0 Then
                     ' The seed comes from the second range, which the second loop also scans. It
                     ' therefore cannot lie outside the scanned readings, as long as that range is
                     ' not empty.
@@ -416,7 +416,7 @@ Partial Public Class VeriVane
         End If
 
 
-        If sngDeadBandZeroPlus = 0% Then
+        If sngDeadBandZeroPlus = 0 Then
             ' Seeded from the first element of the first range.
             If Me.RadioButton2.Checked = True Then
                 sngAngleMaxSelfDifSumPositionwithAverage = aAngleTestSelfDifSumPositionwithAverage((StartExamineDeadBandMinus + 1))

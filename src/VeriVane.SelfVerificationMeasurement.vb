@@ -53,7 +53,7 @@ Partial Public Class VeriVane
             ' DoEvents keeps the form responsive during the wait, so a stop can set
             ' flagStopProgramm. The reading is taken at least 1 s after the last motion.
             StartTimeTimer1 = Microsoft.VisualBasic.DateAndTime.Timer
-            Check1sec = StartTimeTimer1 + 1D
+            Check1sec = StartTimeTimer1 + 1
             Do
                 System.Windows.Forms.Application.DoEvents()
             Loop Until Not Check1sec > Microsoft.VisualBasic.DateAndTime.Timer()
@@ -116,7 +116,7 @@ Partial Public Class VeriVane
             If CounterStepAzimuth = intStepsAzimuthPerPosition Then 'then and only then I make a comparison between the first and second channel, only in
                 'positions where I stooped echo theo olous tis 30 vimatwn
                 StartTimeTimer1 = Microsoft.VisualBasic.DateAndTime.Timer
-                Check1sec = StartTimeTimer1 + 1D
+                Check1sec = StartTimeTimer1 + 1
                 Do
                     System.Windows.Forms.Application.DoEvents()
                 Loop Until Not Check1sec > Microsoft.VisualBasic.DateAndTime.Timer()
@@ -137,7 +137,7 @@ Partial Public Class VeriVane
             If CounterStepAzimuth < intStepLastPosition Then StepAzimuthFirstDataSelf()
             If CounterStepAzimuth = intStepLastPosition Then  'If I am at the last steps that I can't take 30 here i make the measurements ok
                 StartTimeTimer1 = Microsoft.VisualBasic.DateAndTime.Timer
-                Check1sec = StartTimeTimer1 + 1D
+                Check1sec = StartTimeTimer1 + 1
                 Do
                     System.Windows.Forms.Application.DoEvents()
                 Loop Until Not Check1sec > Microsoft.VisualBasic.DateAndTime.Timer()

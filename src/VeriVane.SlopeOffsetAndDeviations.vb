@@ -47,15 +47,15 @@ Partial Public Class VeriVane
             SumYiIn2 = SumYiIn2 + aYiIn2(i)
             SumXiYi = SumXiYi + aXiYi(i)
         Next
-        AverageXi = SumXi / 377.0F
-        AverageYi = SumYi / 377.0F
-        FactorA = 377.0F * SumXiYi - (SumXi * SumYi)
+        AverageXi = SumXi / 377
+        AverageYi = SumYi / 377
+        FactorA = 377 * SumXiYi - (SumXi * SumYi)
         ' This is the least-squares slope, (nΣxy − ΣxΣy)/(nΣx² − (Σx)²) with n = 377. The
         ' denominator is zero when every x in 12..388 is equal.
-        FactorA = FactorA / (377.0F * SumXiIn2 - (SumXi) ^ 2)
+        FactorA = FactorA / (377 * SumXiIn2 - (SumXi) ^ 2)
         ' The intercept is (Σy − aΣx)/n. For example, x = 0, 1, 2 and y = 1, 3, 5 give a = 2 and b
         ' = 1.
-        FactorB = (SumYi - FactorA * SumXi) / 377.0F
+        FactorB = (SumYi - FactorA * SumXi) / 377
 
         oSheet2.Range("M14").Value = FactorB
         oSheet2.Range("M12").Value = FactorA
