@@ -26,7 +26,7 @@ Module Module1
     Public oldCI As System.Globalization.CultureInfo
 
     ' Timing, in seconds since midnight (DateAndTime.Timer).
-    Public StartTimeTimer1, StartTimeTimer2, Check1sec, Check100msec, Check400msec, Check500msec As Double
+    Public StartTimeTimer1, StartTimeTimer2, Check1sec, Check5msec, Check400msec, Check500msec As Double
 
     ' Loop counters.
     Public i, j, k, n, y As Integer

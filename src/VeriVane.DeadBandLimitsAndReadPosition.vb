@@ -447,7 +447,7 @@ Partial Public Class VeriVane
     '/// Read the measured angle.
     '/// </summary>
 
-    Private Sub cmdReadPosition_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRealPosition.Click
+    Private Sub cmdReadPosition_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReadPosition.Click
 
         ' A read is allowed only after the device check has finished, the device was accepted, no
         ' error is pending, and no run, self-verification or dead-band search is in progress.

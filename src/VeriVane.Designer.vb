@@ -61,7 +61,7 @@ Partial Class VeriVane
         Me.cmdStopContinueMode = New System.Windows.Forms.Button
         Me.GeometricalLeftButton = New System.Windows.Forms.Button
         Me.GeometricalRightButton = New System.Windows.Forms.Button
-        Me.cmdRealPosition = New System.Windows.Forms.Button
+        Me.cmdReadPosition = New System.Windows.Forms.Button
         Me.GroupBox4 = New System.Windows.Forms.GroupBox
         Me.Label11 = New System.Windows.Forms.Label
         Me.OutputList = New System.Windows.Forms.ListBox
@@ -395,7 +395,7 @@ Partial Class VeriVane
         Me.GroupBox3.Controls.Add(Me.cmdStopContinueMode)
         Me.GroupBox3.Controls.Add(Me.GeometricalLeftButton)
         Me.GroupBox3.Controls.Add(Me.GeometricalRightButton)
-        Me.GroupBox3.Controls.Add(Me.cmdRealPosition)
+        Me.GroupBox3.Controls.Add(Me.cmdReadPosition)
         Me.GroupBox3.Location = New System.Drawing.Point(460, 12)
         Me.GroupBox3.Name = "GroupBox3"
         Me.GroupBox3.Size = New System.Drawing.Size(500, 92)
@@ -439,14 +439,14 @@ Partial Class VeriVane
         Me.GeometricalRightButton.TabIndex = 37
         Me.GeometricalRightButton.Text = "Right >>"
         '
-        'cmdRealPosition
+        'cmdReadPosition
         '
-        Me.cmdRealPosition.UseVisualStyleBackColor = True
-        Me.cmdRealPosition.Location = New System.Drawing.Point(398, 25)
-        Me.cmdRealPosition.Name = "cmdRealPosition"
-        Me.cmdRealPosition.Size = New System.Drawing.Size(92, 55)
-        Me.cmdRealPosition.TabIndex = 38
-        Me.cmdRealPosition.Text = "Read Position"
+        Me.cmdReadPosition.UseVisualStyleBackColor = True
+        Me.cmdReadPosition.Location = New System.Drawing.Point(398, 25)
+        Me.cmdReadPosition.Name = "cmdReadPosition"
+        Me.cmdReadPosition.Size = New System.Drawing.Size(92, 55)
+        Me.cmdReadPosition.TabIndex = 38
+        Me.cmdReadPosition.Text = "Read Position"
         '
         'GroupBox4
         '

@@ -62,11 +62,11 @@ Partial Public Class VeriVane
                 '    --> CheckTime will have the value of Timer + 0.005s
                 StartTimeTimer2 = DateAndTime.Timer
                 ' Paces requests at least 5 ms apart, while still handling form events.
-                Check100msec = StartTimeTimer2 + 0.005
+                Check5msec = StartTimeTimer2 + 0.005
                 ' stay within loop until Timer is > CheckTime
                 Do
                     System.Windows.Forms.Application.DoEvents()
-                Loop Until Check100msec <= DateAndTime.Timer
+                Loop Until Check5msec <= DateAndTime.Timer
 
                 SerialPort1.Write(ChannelSend)
                 MeasureChannel = ""

@@ -198,10 +198,10 @@ Partial Public Class VeriVane
 
                 StartTimeTimer2 = DateAndTime.Timer
                 ' This adds 0.005 s, so the wait before each request is about 5 ms.
-                Check100msec = StartTimeTimer2 + 0.005
+                Check5msec = StartTimeTimer2 + 0.005
                 Do
                     Application.DoEvents()
-                Loop While DateAndTime.Timer < Check100msec
+                Loop While DateAndTime.Timer < Check5msec
 
                 SerialPort1.Write(ChannelSend)
 

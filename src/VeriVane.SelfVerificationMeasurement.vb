@@ -200,11 +200,10 @@ Partial Public Class VeriVane
                 aMeasureChannel(2) = 0
                 aMeasureChannel(3) = 0
                 StartTimeTimer2 = Microsoft.VisualBasic.DateAndTime.Timer
-                ' The wait is 5 ms despite the name.
-                Check100msec = StartTimeTimer2 + 0.005
+                Check5msec = StartTimeTimer2 + 0.005
                 Do
                     System.Windows.Forms.Application.DoEvents()
-                Loop Until Not Check100msec > Microsoft.VisualBasic.DateAndTime.Timer()
+                Loop Until Not Check5msec > Microsoft.VisualBasic.DateAndTime.Timer()
 
 
                 SerialPort1.Write(ChannelSend)

@@ -118,10 +118,10 @@ Partial Public Class VeriVane
                ' DateAndTime.Timer counts seconds since midnight, so this waits 5 ms before each
                ' request. DoEvents keeps the form responsive during the wait.
                StartTimeTimer2 = DateAndTime.Timer
-               Check100msec = StartTimeTimer2 + 0.005
+               Check5msec = StartTimeTimer2 + 0.005
                Do
                    System.Windows.Forms.Application.DoEvents()
-               Loop Until Check100msec <= DateAndTime.Timer
+               Loop Until Check5msec <= DateAndTime.Timer
                ' Each request returns two bytes, and the loop below waits until both have
                ' arrived, for one second at most.
                SerialPort1.Write(ChannelSend)

@@ -60,7 +60,7 @@ Partial Public Class VeriVane
     Friend WithEvents Label10 As System.Windows.Forms.Label
     Friend WithEvents cboNextVerificationDate As System.Windows.Forms.ComboBox
     Friend WithEvents cmdSearchDeadBand As System.Windows.Forms.Button
-    Friend WithEvents cmdRealPosition As System.Windows.Forms.Button
+    Friend WithEvents cmdReadPosition As System.Windows.Forms.Button
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
     Public WithEvents txtDeadBandPlus As System.Windows.Forms.TextBox

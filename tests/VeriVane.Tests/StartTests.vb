@@ -13,7 +13,7 @@ Public Class StartTests
                                                Sub()
                                                    If clicked Then Return
                                                    clicked = True
-                                                   GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.cmdRealPosition, {EventArgs.Empty})
+                                                   GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.cmdReadPosition, {EventArgs.Empty})
                                                End Sub)
                        Assert.Equal({"Please wait until an OK message...", "VeriVane found on /dev/ttyUSB0. OK!"}, ui.Messages)
                        Assert.Equal(1, Global.VeriVane.Module1.flagCorrectDevice)
