@@ -15,7 +15,7 @@ Imports System.Drawing
 Partial Public Class VeriVane
     Inherits System.Windows.Forms.Form
 
-#Region "Error 警示 And Oupt Methods"
+#Region "Error And Output Methods"
 
 #Region "Device errorHandle"
 

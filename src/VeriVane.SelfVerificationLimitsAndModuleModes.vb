@@ -2,7 +2,7 @@ Imports System.Globalization
 Partial Public Class VeriVane
     Inherits System.Windows.Forms.Form
 
-#Region "Methoden entsprechend konvertiert"
+#Region "Dead Band Limits Self"
     Public Sub FindLimitsDeadBandSelf()
         If Me.RadioButton2.Checked = True Then
             strDeadBandPlus = txtDeadBandPlus.Text
@@ -156,7 +156,7 @@ Partial Public Class VeriVane
         End If
     End Sub
 #End Region
-#Region "Binary-Mode fehlerhaft"
+#Region "DLP-Module Binary Mode"
     Public Sub Set_DLP_Module_Binary_Mode()
         ' A pending error or a stop request skips all port traffic.
         If ErrorOutputFlag = 1 Then Exit Sub
@@ -194,10 +194,6 @@ Partial Public Class VeriVane
         SerialPort1.Write("Y")
         strReadFirstBuffer = SerialPort1.ReadExisting
     End Sub
-#End Region
-#Region "Binary mode fehlerhaft"
-#End Region
-#Region "Continuous mode fehlerhaft"
 #End Region
 
 End Class

@@ -297,7 +297,7 @@ Partial Public Class VeriVane
             MeasuredValue = dblMeasureChannel
         End If
     End Sub
-#Region "04 Steps - Excel Open for  Vane Measured"
+#Region "Excel Open for Vane Measured"
     ''' <summary>
     ''' Stores one point at index CounterStorageFirstData and writes it to sheet 2. The workbook is
     ''' opened only on the first point of the forward scan. The inverse scan writes to the same

@@ -1,6 +1,5 @@
 #Const Debug2 = 1
 Imports System.IO.Ports
-Imports VeriVane.VeriVane
 Imports System.Threading
 Partial Public Class VeriVane
    Inherits System.Windows.Forms.Form
@@ -255,7 +254,7 @@ Partial Public Class VeriVane
        Sarith = Sarith + dblintMeasuredChannelUncertainty(19)
        Sparan = 19
        ' Sample standard deviation with n - 1 = 19.
-       StanDev = Math.Sqrt(Sarith / 19)
+       StanDev = Math.Sqrt(Sarith / Sparan)
        ' Standard error of the mean of 20 samples, then scaled from counts to degrees at 360 per
        ' 1023. For example, 2 counts gives 2 / sqrt(20) = 0.447 counts, which is about 0.157
        ' degrees.
