@@ -45,7 +45,7 @@ Partial Public Class VeriVane
             'If j is greater than 350 the windvane has stopped too often in the right direction, so it seems to be damaged.
             If j > 350 Then
                 Msg = "Please check your windvane! Maybe it is damaged."       ' Define message.
-                Style = 16
+                Style = vbCritical
                 Title = "ERROR!"
                 Response = MsgBox(Msg, Style, Title)    ' Display message.
                 flagErrorWindVane = 1
